@@ -1,0 +1,111 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Text;
+using System.Web;
+using System.Web.UI;
+using System.Web.UI.HtmlControls;
+using System.Web.UI.WebControls;
+using System.Web.UI.WebControls.WebParts;
+using System.Xml;
+using ALNEVO.Logic;
+using ALNEVO.Model;
+using ALNEVO.Model.Enums;
+
+namespace ALNEVO
+{
+	/// <summary>
+	/// Returns to the XmlHttpRequest calller an XML document with all the itemas defined
+	/// </summary>
+	public class GetGroupList : Page
+	{
+		protected void Page_Load(object sender, EventArgs e)
+		{
+			int page = 0; // current page of grid
+			int rows = 0; // number of rows per page
+			// required response parameters
+			if (!string.IsNullOrEmpty(Request.QueryString["page"]))
+			{
+				int.TryParse(Request.QueryString["page"], out page);
+			}
+			if (!string.IsNullOrEmpty(Request.QueryString["rows"]))
+			{
+				int.TryParse(Request.QueryString["rows"], out rows);
+			}
+			// check all required inputs are present
+			// return is rows value is not specified
+			if (page < 1 || rows < 1)
+			{
+				ErrorLogic.InternalError(InternalErrorCode.NoPageOrRowsForGetGroupList);
+				return;
+			}
+			ConfigurationValues cv = ConfigLogic.GetConfigurationValues(false);
+			
+			// first select all the available items, taking in to account the user's permissions
+			AccessToken currentUser = AccessLogic.GetAccessToken(cv);
+			List<LisGroup> allItems;
+			if (currentUser.AccessLevel != AccessLevel.MaintenanceUser) // grid not available to non-maintenance user
+			{
+				allItems = new List<LisGroup>();
+			}
+			else
+			{
+				allItems = cv.AvailableGroups;
+			}
+
+			// sort the list.  Our collection will always start sorted alphabetically by id
+			if (!string.IsNullOrEmpty(Request.QueryString["sord"]) && Request.QueryString["sord"] == "desc")
+			{
+				allItems.Reverse(0, allItems.Count);
+			}
+			
+			int startRowForDisplay = (page - 1) * rows;
+            List<LisGroup> sortedItems;
+			if (startRowForDisplay >= allItems.Count)
+			{
+				sortedItems = new List<LisGroup>();
+			}
+			else
+			{
+				int endRowForDisplay = (startRowForDisplay + rows) - 1;
+				if (endRowForDisplay >= allItems.Count)
+				{
+					endRowForDisplay = allItems.Count - 1;
+				}
+                sortedItems = new List<LisGroup>();
+				for (int i = startRowForDisplay; i <= endRowForDisplay; i++)
+				{
+					sortedItems.Add(allItems[i]);
+				}
+			}
+
+			// the result is rounded down, so 0-20 items would be page "0"
+			// so we add 1
+			int totalPages = (allItems.Count / 20) + 1;
+			StringBuilder sb = new StringBuilder();
+			
+			// create the jqGrid XML file
+			XmlWriter writer = new XmlTextWriter(Response.OutputStream, Encoding.UTF8);
+			writer.WriteStartElement("rows"); // root
+			writer.WriteElementString("page", page.ToString());
+			writer.WriteElementString("total", totalPages.ToString());
+			writer.WriteElementString("records", sortedItems.Count.ToString());
+            foreach (LisGroup item in sortedItems)
+			{
+				writer.WriteStartElement("row");
+				writer.WriteAttributeString("id", item.GroupId);
+				// the order of elements is imprtant!
+				writer.WriteElementString("cell", item.GroupId);
+				writer.WriteElementString("cell", item.GroupDescription);
+                writer.WriteElementString("cell", item.ShowMore?"yes":"no");
+                writer.WriteElementString("cell", item.ShowSoftKeys?"yes":"no");
+                writer.WriteElementString("cell", item.ShowLogin?"yes":"no"); // yes or no
+                writer.WriteElementString("cell", item.ShowChangePassword?"yes":"no");
+				writer.WriteEndElement();
+			}
+			writer.WriteEndElement();
+			// make sure this is the last thing we do so we don't have stuff appended
+			writer.Close();
+		}
+	}
+}

@@ -1,0 +1,62 @@
+using System;
+using System.Web;
+using System.Configuration;
+
+
+namespace ALNEVO
+{
+    public class Global : System.Web.HttpApplication
+    {
+        public void Application_Error(object sender, EventArgs e)
+        {
+            // Fires when an unhandled error occurs
+            var lastError = Server.GetLastError();
+
+            if (lastError.GetType() == typeof(HttpException))
+            {
+                var httpException = (HttpException)lastError;
+                if (httpException.GetHttpCode() == 404)
+                {
+                    Server.ClearError();
+                    Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.PageNotKnown);
+                    return;
+                }
+            }
+            if (lastError.GetType() == typeof(HttpRequestValidationException))
+            {
+                Server.ClearError();
+                Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.DangerousForm);
+                return;
+            }
+            if (lastError.Message.ToLower().Contains("viewstate") || 
+                (lastError.GetBaseException() != null && lastError.GetBaseException().Message.ToLower().Contains("viewstate")))
+            {
+                Server.ClearError();
+                Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.ViewstateError);
+                return;
+            }
+
+            if (lastError.GetBaseException() != null &&
+                lastError.GetBaseException().Message.ToLower().Contains("maximum request length exceeded"))
+            {
+                Server.ClearError();
+                Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.MaximumRequestExceeded);
+                return;
+            }
+
+            var recipientAddress = ConfigurationManager.AppSettings["ErrorEmailAddress"];
+            if (!string.IsNullOrEmpty(recipientAddress))
+            {
+                try
+                {
+                    lastError = lastError.GetBaseException();
+                    Logic.ErrorLogic.ReportError(lastError, Request.Url.ToString(), recipientAddress);
+                    Server.ClearError();
+                    Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.EmailSent);
+                }
+                catch
+                { }
+            }
+        }
+    }
+}

@@ -1,0 +1,3 @@
+Public Class ShowUpdateProgress
+
+End Class
