@@ -256,6 +256,17 @@ Public Class Main
         End If
         txtBureauName.Enabled = True
 
+        If Not liParameterFile.DocumentElement.SelectSingleNode("documentURLTextToReplace") Is Nothing Then
+            txtDocumentURLTextToReplace.Text = liParameterFile.DocumentElement.SelectSingleNode("documentURLTextToReplace").InnerText
+        Else
+            txtDocumentURLTextToReplace.Text = ""
+        End If
+        If Not liParameterFile.DocumentElement.SelectSingleNode("documentURLReplacingText") Is Nothing Then
+            txtDocumentURLReplacingText.Text = liParameterFile.DocumentElement.SelectSingleNode("documentURLReplacingText").InnerText
+        Else
+            txtDocumentURLReplacingText.Text = ""
+        End If
+
         btnUpdate.Enabled = True
 
         cbHideDocumentReferences.Enabled = True
