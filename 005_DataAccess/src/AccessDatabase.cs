@@ -969,11 +969,6 @@ namespace DataAccess
                         cmd.CommandText = string.Format("INSERT INTO {0} ([UserId], [Password]) VALUES(?, ?);", tableName);
                         cmd.Parameters.Add("UserId", OleDbType.VarChar).Value = user.UserId;
                         cmd.Parameters.Add("Password", OleDbType.VarChar).Value = user.Password;
-                        if (maintenanceUsers && user.BelongsTo != null)
-                        {
-                            cmd.CommandText = string.Format("INSERT INTO {0} ([UserId], [Password], BelongsTo) VALUES(?, ?, ?);", tableName);
-                            cmd.Parameters.Add("BelongsTo", OleDbType.VarChar).Value = user.BelongsTo;
-                        }
                         cmd.ExecuteNonQuery();
 
                         isChanged = true;
@@ -1931,6 +1926,10 @@ namespace DataAccess
                 cmd.Parameters.Add("SearchString", OleDbType.VarChar).Value = searchRequest.NewSearchString + "%";
                 return "WHERE [ItemRef] Like ? ";
             }
+            else if (searchRequest.SearchingAll)
+            {
+                return "WHERE 1=1 ";
+            }
             else // F
             {
                 string[] searchTerms = searchRequest.NewSearchString.Split(' ');
@@ -2011,9 +2010,9 @@ namespace DataAccess
             }
             switch (data.GetByte(data.GetOrdinal("Popularity")))
             {
-                case 1: result.ItemPopularity = Model.Enums.Popularity.nonclinical; break;
-                case 3: result.ItemPopularity = Model.Enums.Popularity.essential; break;
-                default: result.ItemPopularity = Model.Enums.Popularity.clinical; break;
+                case 1: result.ItemPopularity = Model.Enums.Popularity.popular; break;
+                case 3: result.ItemPopularity = Model.Enums.Popularity.obscure; break;
+                default: result.ItemPopularity = Model.Enums.Popularity.normal; break;
             }
 
             return result;

@@ -446,6 +446,9 @@ Public Class Main
         ' If the database doesn't already have a field called 'RequiresPTag', create it and load
         ' it with 'true' values
         Dim lngPTagFieldNumber As Integer
+        ' Read the columns afresh: the result set above may have been closed to add Popularity.
+        objLIDatabase.CloseResults()
+        objLIDatabase.ExecuteToResults("Select * From LIEntry")
         Try
             ' An exception means the column is absent. It is then added and set on every existing
             ' row.
@@ -549,11 +552,6 @@ Public Class Main
             Me.btnInstall.Enabled = True
             Me.Cursor = Cursors.Default
             Exit Sub
-        End If
-        ' If we have an existing version file (i.e. an old version file), rename it
-        ' to ensure we keep it for posterity
-        If boolVersionFilePresent Then
-            Rename(System.IO.Path.Combine(strTargetInstallationDirectory, strVersionFileName), System.IO.Path.Combine(strTargetInstallationDirectory, strVersionFileName & "a"))
         End If
 
         ' Copy over the install directory from the source to the target
