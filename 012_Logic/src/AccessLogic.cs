@@ -4,7 +4,7 @@ using System.Web;
 using DataAccess;
 using Model;
 using System.Web.UI;
-using Model.Enums;
+using static Model.Enums;
 
 namespace Logic
 {
@@ -27,7 +27,7 @@ namespace Logic
                 accessToken.UserId = "Anonymous";
                 if (config.WebValidationRequired)
                 {
-                    accessToken.AccessLevel = AccessLevel.Denied;
+                    accessToken.AccessLevel = AccessLevel.noaccess;
                 }
                 else
                 {
@@ -41,7 +41,7 @@ namespace Logic
                             break;
                         }
                     }
-                    accessToken.AccessLevel = AccessLevel.Read;
+                    accessToken.AccessLevel = AccessLevel.webuser;
                 }
             }
             return accessToken;
@@ -51,7 +51,7 @@ namespace Logic
         {
             if (HttpContext.Current.Session["LoggedOut"] != null)
             {
-                ErrorLogic.InternalError(InternalErrorCode.RestartSessionRequired);
+                ErrorLogic.InternalError(InternalErrorCode.backafterlogout);
             }
 
             var accessToken = (AccessToken)viewstate["CurrentUser"];
@@ -76,13 +76,13 @@ namespace Logic
             foreach (var user in config.LisUsers)
             {
                 if (user.UserId.ToLower() == userId.ToLower() && user.Password == password)
-                    return AccessLevel.Modify;
+                    return AccessLevel.maintenanceuser;
             }
 
             return config.UseSql ?
-                (SqlDatabase.IsIdPasswordValid(userId, password, config) ? AccessLevel.Read : AccessLevel.Denied)
+                (SqlDatabase.IsIdPasswordValid(userId, password, config) ? AccessLevel.webuser : AccessLevel.noaccess)
                 :
-                (AccessDatabase.IsIdPasswordValid(userId, password, config) ? AccessLevel.Read : AccessLevel.Denied);
+                (AccessDatabase.IsIdPasswordValid(userId, password, config) ? AccessLevel.webuser : AccessLevel.noaccess);
         }
 
         public static void AllowAccess(string userId, AccessLevel accessLevel, LisGroup group)

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Web;
 using DataAccess;
 using Model;
-using Model.Enums;
+using static Model.Enums;
 using System.IO;
 
 namespace Logic
@@ -12,25 +12,25 @@ namespace Logic
     {
         public static Attachment GetAttachment(string attachmentName, AccessToken accessToken, ConfigurationValues config)
         {
-            if (config.UseSql || config.MaximumAttachmentSize == 0)
+            if (config.UseSql && config.MaximumAttachmentSize != 0)
                 return SqlDatabase.GetAttachment(attachmentName, accessToken.UserId.ToLower() == "anonymous", config);
-            ErrorLogic.InternalError(InternalErrorCode.AttachmentsNotSupportedForAccessDb);
+            ErrorLogic.InternalError(InternalErrorCode.attachmentsnotsupported);
             return null;
         }
 
         public static bool AddAttachment(Attachment attachment, bool allowOverwrite, ConfigurationValues config)
         {
-            if (config.UseSql || config.MaximumAttachmentSize == 0)
+            if (config.UseSql && config.MaximumAttachmentSize != 0)
                 return SqlDatabase.AddAttachment(attachment, allowOverwrite, config);
-            ErrorLogic.InternalError(InternalErrorCode.AttachmentsNotSupportedForAccessDb);
+            ErrorLogic.InternalError(InternalErrorCode.attachmentsnotsupported);
             return false;
         }
 
         public static List<Attachment> GetAttachmentMetaData(ConfigurationValues config)
         {
-            if (config.UseSql || config.MaximumAttachmentSize == 0)
+            if (config.UseSql && config.MaximumAttachmentSize != 0)
                 return SqlDatabase.GetAttachmentMetaData(config);
-            ErrorLogic.InternalError(InternalErrorCode.AttachmentsNotSupportedForAccessDb);
+            ErrorLogic.InternalError(InternalErrorCode.attachmentsnotsupported);
             return new List<Attachment>();
         }
 
@@ -38,7 +38,7 @@ namespace Logic
         {
             if (config.UseSql)
                 return SqlDatabase.DeleteAttachment(attachmentName, config);
-            ErrorLogic.InternalError(InternalErrorCode.AttachmentsNotSupportedForAccessDb);
+            ErrorLogic.InternalError(InternalErrorCode.attachmentsnotsupported);
             return string.Empty;
         }
 
@@ -46,7 +46,7 @@ namespace Logic
         {
             if (config.UseSql)
                 return SqlDatabase.ChangeAttachment(existingAttachmentName, newAttachmentName, available2Anonymous, config);
-            ErrorLogic.InternalError(InternalErrorCode.AttachmentsNotSupportedForAccessDb);
+            ErrorLogic.InternalError(InternalErrorCode.attachmentsnotsupported);
             return string.Empty;
         }
 
@@ -54,7 +54,7 @@ namespace Logic
         {
             if (config.UseSql)
                 return SqlDatabase.IsAttachmentPresent(attachmentName, config);
-            ErrorLogic.InternalError(InternalErrorCode.AttachmentsNotSupportedForAccessDb);
+            ErrorLogic.InternalError(InternalErrorCode.attachmentsnotsupported);
             return false;
         }
         public static string ValidateDocumentLibraryLinks(List<LisLink> linksForUpdate, ConfigurationValues config)

@@ -7,7 +7,7 @@ using System.Xml;
 using System.IO;
 
 using Model;
-using Model.Enums;
+using static Model.Enums;
 using DataAccess;
 
 namespace Logic
@@ -84,13 +84,13 @@ namespace Logic
                 config.StopList = new List<String>();
             }
 
-            config.DocumentLinkReplacements = ParseValuePairs("DocumentLinkReplacements", false);
+            config.DocumentLinkReplacements.AddRange(ParseValuePairs("DocumentLinkReplacements", false));
 
             // Both routes for the connection string meet here, and an empty value from either is
             // treated as a configuration problem.
             if (String.IsNullOrEmpty(config.ConnectionString))
             {
-                ErrorLogic.InternalError(InternalErrorCode.ConfigurationProblem);
+                ErrorLogic.InternalError(InternalErrorCode.missingConnectionString);
                 return null;
             }
 
@@ -180,7 +180,7 @@ namespace Logic
         /// </summary>
         public static Boolean HighlightSoftButton(ButtonConfig buttonConfig, ConfigurationValues config)
         {
-            if (buttonConfig.Action != ButtonAction.IndexLookup || buttonConfig.NumberOfDaysForNew < 1)
+            if (buttonConfig.Action != ButtonAction.indexLookup || buttonConfig.NumberOfDaysForNew < 1)
             {
                 return false;
             }
@@ -328,7 +328,7 @@ namespace Logic
         /// </summary>
         public static string FindGroupMatch(AccessToken accessToken, List<KeyValuePair<String, String>> groupList, String defaultValue)
         {
-            if (accessToken.AccessLevel == AccessLevel.Administrator)
+            if (accessToken.AccessLevel == AccessLevel.maintenanceuser)
             {
                 return defaultValue;
             }
@@ -345,7 +345,7 @@ namespace Logic
         }
 
         /// <summary>
-        /// Reports ConfigurationNotFound or ConfigurationBadXml through ErrorLogic and returns null
+        /// Reports missingConfigurationFile or invalidConfigurationFile through ErrorLogic and returns null
         /// in either case.
         /// </summary>
         private static XmlDocument LoadConfigurationFile(String configurationFilePath)
@@ -356,7 +356,7 @@ namespace Logic
 
             if (!File.Exists(configurationFilePath))
             {
-                ErrorLogic.InternalError(InternalErrorCode.ConfigurationNotFound);
+                ErrorLogic.InternalError(InternalErrorCode.missingConfigurationFile);
                 return null;
             }
 
@@ -366,7 +366,7 @@ namespace Logic
             }
             catch (System.Xml.XmlException)
             {
-                ErrorLogic.InternalError(InternalErrorCode.ConfigurationBadXml);
+                ErrorLogic.InternalError(InternalErrorCode.invalidConfigurationFile);
                 return null;
             }
             return configurationFile;
@@ -433,14 +433,14 @@ namespace Logic
                 // the XML settings.
                 if (config.UseSql)
                 {
-                    ErrorLogic.InternalError(InternalErrorCode.NoConnectionString);
+                    ErrorLogic.InternalError(InternalErrorCode.missingSqlConnectionString);
                     return null;
                 }
 
                 XmlNode databaseName = configurationFile.DocumentElement.SelectSingleNode("databaseName");
                 if (databaseName == null || String.IsNullOrEmpty(databaseName.InnerText))
                 {
-                    ErrorLogic.InternalError(InternalErrorCode.NoDatabaseName);
+                    ErrorLogic.InternalError(InternalErrorCode.missingDatabaseNameNode);
                     return null;
                 }
                 string databaseFileName = databaseName.InnerText;
@@ -607,13 +607,13 @@ namespace Logic
             switch (GetConfigurationValue(buttonConfiguration, "action").ToLower())
             {
                 case "index lookup":
-                    buttonConfig.Action = ButtonAction.IndexLookup;
+                    buttonConfig.Action = ButtonAction.indexLookup;
                     break;
                 case "web lookup":
-                    buttonConfig.Action = ButtonAction.WebLookup;
+                    buttonConfig.Action = ButtonAction.webLookup;
                     break;
                 case "document lookup":
-                    buttonConfig.Action = ButtonAction.DocumentLookup;
+                    buttonConfig.Action = ButtonAction.documentLookup;
                     break;
                 default:
                     return null;

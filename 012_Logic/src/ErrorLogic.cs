@@ -3,7 +3,7 @@ using System.Net.Mail;
 using System.Text;
 using System.Web;
 
-using Model.Enums;
+using static Model.Enums;
 
 namespace Logic
 {

@@ -108,13 +108,13 @@ namespace Logic
                         link.WebFormattedAddress = "http://" + link.Address;
                     }
 
-                    if (link.WebFormattedAddress.ToLower().StartsWith("http://solnetix") && link.WebFormattedAddress.Length > 12)
+                    if (link.WebFormattedAddress.ToLower().StartsWith("http://solnetix") && link.WebFormattedAddress.Length > 15)
                     {
-                        if (link.WebFormattedAddress.Substring(12, 1) == "?")
+                        if (link.WebFormattedAddress.Substring(15, 1) == "?")
                         {
-                            if (link.WebFormattedAddress.Length > 13)
+                            if (link.WebFormattedAddress.Length > 16)
                             {
-                                link.WebFormattedAddress = "lis.aspx?search=" + link.WebFormattedAddress.Substring(13);
+                                link.WebFormattedAddress = "lis.aspx?search=" + link.WebFormattedAddress.Substring(16);
                             }
                         }
                         else
@@ -122,7 +122,7 @@ namespace Logic
                             int id = 0;
                             // A non-numeric or zero tail leaves id at 0, and the address is then
                             // left untouched rather than pointing at item 0.
-                            int.TryParse(link.WebFormattedAddress.Substring(12), out id);
+                            int.TryParse(link.WebFormattedAddress.Substring(15), out id);
                             if (id != 0)
                             {
                                 link.WebFormattedAddress = "lis.aspx?id=" + id.ToString();
@@ -132,9 +132,7 @@ namespace Logic
                 }
                 else
                 {
-                    // Non-web links are file paths; note that ReformatDocumentLink already
-                    // HTML-encodes, so these addresses pass through HtmlEncode a second time on
-                    // the next step.
+                    // Non-web links are file paths.
                     link.WebFormattedAddress = ReformatDocumentLink(link.Address, config);
                 }
 
@@ -173,7 +171,7 @@ namespace Logic
                 }
             }
 
-            returnValue = System.Web.HttpContext.Current.Server.HtmlEncode(returnValue.Replace("\\", "/"));
+            returnValue = returnValue.Replace("\\", "/");
             return returnValue;
         }
 

@@ -59,7 +59,7 @@ namespace Logic
             }
             catch
             {
-                ErrorLogic.InternalError(Model.Enums.InternalErrorCode.CannotUpdateLog);
+                ErrorLogic.InternalError(Model.Enums.InternalErrorCode.loggingProblem);
             }
         }
     }

@@ -229,8 +229,8 @@ namespace Logic
                 {
                     result.NewSearchString = dt.ToString("d MMMM yyyy");
 
-                    // This tests result.SearchType on a fresh request, not the sortOrder
-                    // parameter.
+                    // SearchType is set by the caller after this; GetSearchResults orders a
+                    // review-date ("R") search by review date.
                     if (result.SearchType == "R")
                     {
                         result.OrderByClause = "ORDER BY [ReviewDate]";
@@ -279,6 +279,10 @@ namespace Logic
         public static List<Model.SearchResult> GetSearchResults(string searchType, Model.SearchRequest searchRequest, Model.AccessToken accessToken, Model.ConfigurationValues config)
         {
             List<Model.SearchResult> results = new List<Model.SearchResult>();
+            if (searchType == "R")
+            {
+                searchRequest.OrderByClause = "ORDER BY [ReviewDate]";
+            }
             if (config.UseSql)
             {
                 switch (searchType)
@@ -446,27 +450,27 @@ namespace Logic
             int link = itemText.ToLower().IndexOf(@"http://solnetix?");
             if (link >= 0)
             {
-                // Fewer than 15 characters from the link start to the end of the text becomes "#".
-                // The search term itself begins 13 characters in.
-                if (itemText.Length - link < 15)
+                // Fewer than 18 characters from the link start to the end of the text becomes "#".
+                // The search term itself begins 16 characters in.
+                if (itemText.Length - link < 18)
                 {
                     return ReplaceSolnetixLink(itemText, link, "#");
                 }
 
-                string solnetixSearchTerm = GetSolnetixSearchTerm(itemText, link + 13);
+                string solnetixSearchTerm = GetSolnetixSearchTerm(itemText, link + 16);
                 return ReplaceSolnetixLink(itemText, link, "LIS.aspx?search=" + solnetixSearchTerm);
             }
             else
             {
                 link = itemText.ToLower().IndexOf(@"http://solnetix");
-                if (itemText.Length - link < 14)
+                if (itemText.Length - link < 17)
                 {
                     return ReplaceSolnetixLink(itemText, link, "#");
                 }
 
-                // The id is read from the digits right after the 12-character prefix; if there are
+                // The id is read from the digits right after the 15-character prefix; if there are
                 // none, it is 0.
-                int solnetixLinkId = GetSolnetixItemId(itemText, link + 12);
+                int solnetixLinkId = GetSolnetixItemId(itemText, link + 15);
                 return ReplaceSolnetixLink(itemText, link, "LIS.aspx?id=" + solnetixLinkId);
             }
         }
