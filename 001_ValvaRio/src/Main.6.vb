@@ -292,20 +292,6 @@ Partial Public Class Main
         ' can sit at depth 0, so reaching here means every tag was closed in order.
         Return True
     End Function
-    ''' <summary>
-    ''' Adds an empty child element under the document element only when none with this name exists,
-    ''' so repeated calls do not duplicate it. NodeName is used as an XPath expression relative to
-    ''' the document element, and the document must already have a root element.
-    ''' </summary>
-    Private Sub CreateNodeIfNeeded(ByVal userSettings As XmlDocument, ByVal NodeName As String)
-        ' Create the node if it does not exist
-        Dim node As XmlNode
-
-        If userSettings.DocumentElement.SelectSingleNode(NodeName) Is Nothing Then
-            node = userSettings.CreateElement(NodeName)
-            userSettings.DocumentElement.AppendChild(node)
-        End If
-    End Sub
 #End Region
 
 #Region "Menu button clicks"
@@ -403,8 +389,8 @@ Partial Public Class Main
                         ' An item with no links still takes one row.
                         CurrentRow += 1
                     End If
-                    database.CloseResults()
                 End If
+                database.CloseResults()
             Next
 
             For ColNo = 1 To 10
@@ -431,19 +417,6 @@ Partial Public Class Main
         Worksheet = Nothing
         Workbook = Nothing
         ExcelApplication = Nothing
-    End Sub
-    ''' <summary>
-    ''' Keeps a single scaler window. A later click brings the open one to the front instead of
-    ''' creating another.
-    ''' </summary>
-    Private Sub btnScale_Click() Handles btnScale.Click
-        If frmFormScaler Is Nothing Then
-            frmFormScaler = New FormScaler
-            frmFormScaler.Caller = Me
-            frmFormScaler.Show()
-        Else
-            frmFormScaler.BringToFront()
-        End If
     End Sub
     Private Sub btnIndex_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles btnIndex.Click

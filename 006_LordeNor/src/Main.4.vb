@@ -191,6 +191,13 @@ Partial Public Class Main
                 stopNewWindows = Not (.SelectSingleNode("StopNewWindow") Is Nothing)
                 autoHide = Not (.SelectSingleNode("AutoHide") Is Nothing)
             End If
+            ' The toggle and the pop-up check read the setting in the control file's document, so
+            ' that document is made to hold what was read here.
+            If stopNewWindows AndAlso .SelectSingleNode("StopNewWindow") Is Nothing Then
+                .AppendChild(xmlControlData.CreateElement("StopNewWindow"))
+            ElseIf Not stopNewWindows AndAlso .SelectSingleNode("StopNewWindow") IsNot Nothing Then
+                .RemoveChild(.SelectSingleNode("StopNewWindow"))
+            End If
             ' Set size etc, typically from user data, but if not available, use defaults from app control file
             If strWidth.ToUpper = "MAX" Then
                 Me.WindowState = FormWindowState.Maximized

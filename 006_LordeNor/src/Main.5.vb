@@ -175,6 +175,20 @@ Partial Public Class Main
         End With
     End Sub
 
+    ''' <summary>
+    ''' A setting from the user's file where it is there and not empty, otherwise from the default
+    ''' control file, otherwise "".
+    ''' </summary>
+    Private Function LoadUserData(ByVal userDoc As XmlDocument, ByVal defaultDoc As XmlDocument, ByVal nodeName As String) As String
+        For Each doc As XmlDocument In {userDoc, defaultDoc}
+            If doc.DocumentElement IsNot Nothing AndAlso doc.DocumentElement.SelectSingleNode(nodeName) IsNot Nothing _
+            AndAlso doc.DocumentElement.SelectSingleNode(nodeName).InnerText <> "" Then
+                Return doc.DocumentElement.SelectSingleNode(nodeName).InnerText
+            End If
+        Next
+        Return ""
+    End Function
+
     Private Sub Splitter_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Splitter.MouseEnter
         If Me.autoHide Then
             If Me.panelHidden Then

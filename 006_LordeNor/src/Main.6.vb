@@ -150,6 +150,30 @@ Partial Public Class Main
 
     End Sub
 
+    ''' <summary>
+    ''' Flashes the soft buttons marked to flash by swapping their colours, counting flashButton down
+    ''' and stopping once it drops below zero. Starting at 21 gives 22 ticks that end swapped, and
+    ''' the button stays so until DoSoftButtonAction restores it on its first click.
+    ''' </summary>
+    Private Sub FlashButtonTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlashButtonTimer.Tick
+
+        Dim sButtons() As Button = {btnSoft1, btnSoft2, btnSoft3}
+        For i As Integer = 0 To 2
+            If softButtons(i).Flashes Then
+                If flashButton Mod 2 = 0 Then
+                    sButtons(i).ForeColor = btnSearch.BackColor
+                    sButtons(i).BackColor = btnSearch.ForeColor
+                Else
+                    sButtons(i).ForeColor = btnSearch.ForeColor
+                    sButtons(i).BackColor = btnSearch.BackColor
+                End If
+            End If
+        Next
+        flashButton -= 1
+        If flashButton < 0 Then FlashButtonTimer.Enabled = False
+
+    End Sub
+
 
     ''Handles mouse.  Used to allow mouse forward and backwards buttons
 
@@ -649,9 +673,9 @@ Partial Public Class Main
             ' A negative count is written as "N/A", so callers pass a negative number for actions
             ' that have no match count.
             If numberOfMatches < 0 Then
-                logWriter.WriteLine("{0}" & "," & """{1}""" & "," & """{2}""" & "," & "{3}", logDateTime.ToString("d MMMM yyyy hh:mm"), logType, searchText, "N/A")
+                logWriter.WriteLine("{0}" & "," & """{1}""" & "," & """{2}""" & "," & "{3}", logDateTime.ToString("d MMMM yyyy HH:mm"), logType, searchText, "N/A")
             Else
-                logWriter.WriteLine("{0}" & "," & """{1}""" & "," & """{2}""" & "," & "{3}", logDateTime.ToString("d MMMM yyyy hh:mm"), logType, searchText, numberOfMatches.ToString)
+                logWriter.WriteLine("{0}" & "," & """{1}""" & "," & """{2}""" & "," & "{3}", logDateTime.ToString("d MMMM yyyy HH:mm"), logType, searchText, numberOfMatches.ToString)
             End If
 
             logWriter.Close()

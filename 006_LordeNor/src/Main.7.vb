@@ -28,28 +28,28 @@ Partial Public Class Main
         ' The event args e hold the url
         Dim targetURL As String = HttpUtility.UrlDecode(e.uRL.ToString())
 
-        If targetURL.ToLower.StartsWith("http://solnetix/?") AndAlso targetURL.Length > 14 Then
+        If targetURL.ToLower.StartsWith("http://solnetix/?") AndAlso targetURL.Length > 17 Then
             ' Intercept the fake solnetix URL and interpret it as a search URL
             e.cancel = True
-            Dim searchParameter As String = targetURL.Substring(14, targetURL.Length - 14)
+            Dim searchParameter As String = targetURL.Substring(17, targetURL.Length - 17)
             ShowSearchResult(searchParameter, False, "", True)
 
-        ElseIf targetURL.ToLower.StartsWith("http://solnetix/!") AndAlso targetURL.Length > 15 Then
+        ElseIf targetURL.ToLower.StartsWith("http://solnetix/!") AndAlso targetURL.Length > 18 Then
             ' Intercept the fake solnetix URL and interpret it as a search URL including OBSOLETEs 
             e.cancel = True
-            Dim searchParameter As String = targetURL.Substring(15, targetURL.Length - 15)
+            Dim searchParameter As String = targetURL.Substring(18, targetURL.Length - 18)
             ' Case-sensitive, unlike the lowercased prefix test: only an upper-case "A" selects
             ' the A-Z lookup, and any other letter runs a normal search.
-            If targetURL.Substring(14, 1) = "A" Then
+            If targetURL.Substring(17, 1) = "A" Then
                 ShowAZSearchResult(searchParameter, True, "")
             Else
                 ShowSearchResult(searchParameter, True, "", True)
             End If
 
-        ElseIf targetURL.ToLower.StartsWith("http://solnetix") AndAlso targetURL.Length > 12 AndAlso IsNumeric(targetURL.Substring(12).Replace("/", "")) Then
+        ElseIf targetURL.ToLower.StartsWith("http://solnetix") AndAlso targetURL.Length > 15 AndAlso IsNumeric(targetURL.Substring(15).Replace("/", "")) Then
             ' Intercept the fake solnetix URL and interpret it as an item URL
             e.cancel = True
-            Dim itemNumber As String = targetURL.Substring(12, targetURL.Length - 12 - 1)
+            Dim itemNumber As String = targetURL.Substring(15, targetURL.Length - 15 - 1)
             ShowItemResult(Int64.Parse(itemNumber), "")
 
         ElseIf Not Browser.Document.body.id Is Nothing AndAlso Browser.Document.body.id = "Results" AndAlso _
