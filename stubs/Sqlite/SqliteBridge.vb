@@ -1,7 +1,8 @@
 ' Shared part of the database provider stand-ins (stubs/OleDb stands in for the Jet/ACE OLE DB
-' provider): the database is a SQLite file, reached through Mono.Data.Sqlite. This class opens it,
-' rewrites the SQL dialect into SQLite's, binds parameters by position and hands back results in
-' the types the callers expect; SqliteBridgeReader wraps SQLite's reader.
+' provider, stubs/SqlClient for SQL Server): the database is a SQLite file, reached through
+' Mono.Data.Sqlite. This class opens it, rewrites the SQL dialect into SQLite's, binds parameters
+' by position and hands back results in the types the callers expect; SqliteBridgeReader wraps
+' SQLite's reader.
 Imports System.Data.Common
 Imports System.Globalization
 Imports System.IO
@@ -14,9 +15,10 @@ Namespace Global.SqliteStandIn
 
         Private Shared ReadOnly DateFormats As String() = {"d MMMM yyyy HH:mm:ss", "d MMMM yyyy", "MM/dd/yyyy"}
 
-        ''' <summary>The Data Source of a connection string, as a path of this system.</summary>
-        Public Shared Function DataSource(ByVal connectionString As String) As String
-            Dim path As String = CStr(New DbConnectionStringBuilder With {.ConnectionString = connectionString}("Data Source"))
+        ''' <summary>The file that a connection string names (by Data Source, or by the key given), as a
+        ''' path of this system.</summary>
+        Public Shared Function DataSource(ByVal connectionString As String, Optional ByVal key As String = "Data Source") As String
+            Dim path As String = CStr(New DbConnectionStringBuilder With {.ConnectionString = connectionString}(key))
             Return If(IO.Path.DirectorySeparatorChar = "/"c, path.Replace("\"c, "/"c), path)
         End Function
 
