@@ -6,9 +6,9 @@ using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Xml.Linq;
-using ALNEVO.Logic;
-using ALNEVO.Model;
-using ALNEVO.Model.Enums;
+using Logic;
+using Model;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -38,25 +38,25 @@ namespace ALNEVO
 				ConfigurationValues cv = ConfigLogic.GetConfigurationValues(false);
 				if (!cv.IsDatabaseUpdateable)
 				{
-					ErrorLogic.InternalError(InternalErrorCode.AttemptToChangePasswordOnNonUpdatableDatabase);
+					ErrorLogic.InternalError(InternalErrorCode.cantchangepassword);
 					return;
 				}
 				if (cv.SuppressChangePassword)
 				{
-					ErrorLogic.InternalError(InternalErrorCode.AttemptToChangePasswordOnChangePasswordSuppressed);
+					ErrorLogic.InternalError(InternalErrorCode.cantchangepassword2);
 					return;
 				}
 				AccessToken currentUser = AccessLogic.GetAccessToken(cv);
-				if (currentUser.AccessLevel == AccessLevel.NoUser || !AccessLogic.IsUserLoggedOn())
+				if (currentUser.AccessLevel == AccessLevel.noaccess || !AccessLogic.IsUserLoggedOn())
 				{
 					Response.Redirect("ValidateUser.aspx?return=ChangePassword.aspx");
 					return;
 				}
-				if (currentUser.AccessLevel != AccessLevel.MaintenanceUser)
+				if (currentUser.AccessLevel != AccessLevel.maintenanceuser)
 				{
 					if (currentUser.Group == null || !currentUser.Group.ShowChangePassword)
 					{
-						ErrorLogic.InternalError(InternalErrorCode.AttemptToChangePasswordOnChangePasswordSuppressed);
+						ErrorLogic.InternalError(InternalErrorCode.cantchangepassword2);
 						return;
 					}
 				}
@@ -69,7 +69,7 @@ namespace ALNEVO
 			{
 				ConfigurationValues cv = ConfigLogic.GetConfigurationValues(false);
 				AccessToken currentUser = AccessLogic.GetAccessToken(cv);
-				if (currentUser.AccessLevel == AccessLevel.NoUser || !AccessLogic.IsUserLoggedOn())
+				if (currentUser.AccessLevel == AccessLevel.noaccess || !AccessLogic.IsUserLoggedOn())
 				{
 					currentUser = (AccessToken)ViewState["CurrentUser"];
 					AccessLogic.AllowAccess(currentUser.UserId, currentUser.AccessLevel, currentUser.Group);

@@ -5,9 +5,9 @@ using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Xml.Linq;
-using ALNEVO.Logic;
-using ALNEVO.Model;
-using ALNEVO.Model.Enums;
+using Logic;
+using Model;
+using static Model.Enums;
 
 namespace ALNEVO
 {

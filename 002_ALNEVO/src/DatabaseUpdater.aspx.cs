@@ -5,9 +5,9 @@ using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Xml.Linq;
-using ALNEVO.Logic;
-using ALNEVO.Model;
-using ALNEVO.Model.Enums;
+using Logic;
+using Model;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -66,7 +66,7 @@ namespace ALNEVO
 			{
 				ConfigurationValues cv = ConfigLogic.GetConfigurationValues(true);
 				AccessToken currentUser = AccessLogic.GetAccessToken(cv);
-				if (currentUser.AccessLevel != AccessLevel.MaintenanceUser)
+				if (currentUser.AccessLevel != AccessLevel.maintenanceuser)
 				{
 					Response.Redirect("ValidateUser.aspx?return=DatabaseUpdater.aspx");
 					return;
@@ -108,7 +108,7 @@ namespace ALNEVO
 			{
 				ConfigurationValues cv = ConfigLogic.GetConfigurationValues(false);
 				AccessToken currentUser = AccessLogic.GetAccessToken(cv);
-				if (currentUser.AccessLevel != AccessLevel.MaintenanceUser)
+				if (currentUser.AccessLevel != AccessLevel.maintenanceuser)
 				{
 					currentUser = (AccessToken)ViewState["CurrentUser"];
 					AccessLogic.AllowAccess(currentUser.UserId, currentUser.AccessLevel, currentUser.Group);

@@ -4,9 +4,9 @@ using System.Web.UI;
 using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
-using ALNEVO.Logic;
-using ALNEVO.Model;
-using ALNEVO.Model.Enums;
+using Logic;
+using Model;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -64,7 +64,7 @@ namespace ALNEVO
 
             ConfigurationValues cv = ConfigLogic.GetConfigurationValues(false);
             AccessToken currentUser = AccessLogic.GetAccessToken(cv);
-            if (currentUser.AccessLevel != AccessLevel.MaintenanceUser)
+            if (currentUser.AccessLevel != AccessLevel.maintenanceuser)
             {
                 response.Text = "You must be logged in as a maintenance user to update the database";
                 return;

@@ -9,7 +9,7 @@ using System.Text;
 
 using Model;
 using Logic;
-using Model.Enums;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -26,7 +26,7 @@ namespace ALNEVO
             {
                 ConfigurationValues config = ConfigLogic.GetConfigurationValues(false);
                 AccessToken user = AccessLogic.GetAccessToken(config);
-                if (user.AccessLevel != AccessLevel.ReadWriteAccess)
+                if (user.AccessLevel != AccessLevel.maintenanceuser)
                 {
                     if (String.IsNullOrEmpty(Request.Url.Query))
                     { Response.Redirect("ValidateUser.aspx?return=EditItem.aspx"); }
@@ -49,7 +49,7 @@ namespace ALNEVO
                         LisEntry item = ItemLogic.GetItem(itemId, config);
                         if (item == null)
                         {
-                            ErrorLogic.InternalError(InternalErrorCode.InvalidURLParameters);
+                            ErrorLogic.InternalError(InternalErrorCode.invalidEditId);
                             return;
                         }
                         SetUpForEdit(item, config);
@@ -57,7 +57,7 @@ namespace ALNEVO
                     }
                     else
                     {
-                        ErrorLogic.InternalError(InternalErrorCode.InvalidURLParameters);
+                        ErrorLogic.InternalError(InternalErrorCode.invalidEditId);
                         return;
                     }
                 }
@@ -84,7 +84,7 @@ namespace ALNEVO
             else
             {
                 ConfigurationValues config = ConfigLogic.GetConfigurationValues(false);
-                if (AccessLogic.GetAccessToken(config).AccessLevel != AccessLevel.ReadWriteAccess)
+                if (AccessLogic.GetAccessToken(config).AccessLevel != AccessLevel.maintenanceuser)
                 {
                     AccessToken user = (AccessToken)ViewState["CurrentUser"];
                     AccessLogic.AllowAccess(user.UserId, user.AccessLevel, user.Group);
@@ -136,7 +136,7 @@ namespace ALNEVO
 
             docLinkDataLoad.Text = "<script type=\"text/javascript\">" + Environment.NewLine + "var docLinkData = [";
             allTheLinks = jqGridDocLinksContent.Text.Split(new string[] { "]][[" }, StringSplitOptions.RemoveEmptyEntries);
-            jqGridWebLinksContent.Text = String.Empty;
+            jqGridDocLinksContent.Text = String.Empty;
 
             first = true;
             newLinkIdCounter = 1;

@@ -5,9 +5,9 @@ using System.Web.UI;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Xml.Linq;
-using ALNEVO.Logic;
-using ALNEVO.Model;
-using ALNEVO.Model.Enums;
+using Logic;
+using Model;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -26,20 +26,20 @@ namespace ALNEVO
 			ConfigurationValues cv = ConfigLogic.GetConfigurationValues(false);
 			if (!cv.UseSql || cv.MaximumAttachmentSize == 0)
 			{
-				ErrorLogic.InternalError(InternalErrorCode.FileNotFound);
+				ErrorLogic.InternalError(InternalErrorCode.attachmentsnotsupported);
 				return;
 			}
 			// this page only called when a specific file is requested
 			if (string.IsNullOrEmpty(Request.QueryString["f"]))
 			{
-				ErrorLogic.InternalError(InternalErrorCode.NoIdGiven);
+				ErrorLogic.InternalError(InternalErrorCode.invalidattachmentrequest);
 				return;
 			}
 			AccessToken currentUser = AccessLogic.GetAccessToken(cv);
 			Attachment attachment = AttachmentLogic.GetAttachment(Request.QueryString["f"], currentUser, cv);
 			if (attachment == null)
 			{
-				ErrorLogic.InternalError(InternalErrorCode.IdIncorrect);
+				ErrorLogic.InternalError(InternalErrorCode.unknownattachment);
 				return;
 			}
 			

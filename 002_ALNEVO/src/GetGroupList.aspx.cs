@@ -8,9 +8,9 @@ using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using System.Xml;
-using ALNEVO.Logic;
-using ALNEVO.Model;
-using ALNEVO.Model.Enums;
+using Logic;
+using Model;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -36,7 +36,7 @@ namespace ALNEVO
 			// return is rows value is not specified
 			if (page < 1 || rows < 1)
 			{
-				ErrorLogic.InternalError(InternalErrorCode.NoPageOrRowsForGetGroupList);
+				ErrorLogic.InternalError(InternalErrorCode.invalidgrouplistrequest);
 				return;
 			}
 			ConfigurationValues cv = ConfigLogic.GetConfigurationValues(false);
@@ -44,13 +44,13 @@ namespace ALNEVO
 			// first select all the available items, taking in to account the user's permissions
 			AccessToken currentUser = AccessLogic.GetAccessToken(cv);
 			List<LisGroup> allItems;
-			if (currentUser.AccessLevel != AccessLevel.MaintenanceUser) // grid not available to non-maintenance user
+			if (currentUser.AccessLevel != AccessLevel.maintenanceuser) // grid not available to non-maintenance user
 			{
 				allItems = new List<LisGroup>();
 			}
 			else
 			{
-				allItems = cv.AvailableGroups;
+				allItems = new List<LisGroup>(cv.AvailableGroups);
 			}
 
 			// sort the list.  Our collection will always start sorted alphabetically by id

@@ -4,7 +4,7 @@ using System.Text;
 using System.Xml;
 using Logic;
 using Model;
-using Model.Enums;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -21,7 +21,7 @@ namespace ALNEVO
 			string type = Request.QueryString["type"];
 			if ((page < 1) || (rows < 1) || ((type != "m") && (type != "w")))
 			{
-				ErrorLogic.InternalError(InternalErrorCode.getUserListQueryStringError);
+				ErrorLogic.InternalError(InternalErrorCode.invaliduserlistrequest);
 				return;
 			}
 
@@ -29,7 +29,7 @@ namespace ALNEVO
 			AccessToken currentUser = AccessLogic.GetAccessToken(configurationValues);
 
 			List<LisUser> users;
-			if (currentUser.AccessLevel != AccessLevel.maintain)
+			if (currentUser.AccessLevel != AccessLevel.maintenanceuser)
 				users = new List<LisUser>();
 			else
 				users = AccessLogic.GetUserList(type == "m", configurationValues);

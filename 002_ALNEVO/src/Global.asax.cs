@@ -18,21 +18,21 @@ namespace ALNEVO
                 if (httpException.GetHttpCode() == 404)
                 {
                     Server.ClearError();
-                    Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.PageNotKnown);
+                    Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.unknownPage);
                     return;
                 }
             }
-            if (lastError.GetType() == typeof(HttpRequestValidationException))
+            if (lastError.GetBaseException() is HttpRequestValidationException)
             {
                 Server.ClearError();
-                Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.DangerousForm);
+                Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.dodgyCharacters);
                 return;
             }
             if (lastError.Message.ToLower().Contains("viewstate") || 
                 (lastError.GetBaseException() != null && lastError.GetBaseException().Message.ToLower().Contains("viewstate")))
             {
                 Server.ClearError();
-                Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.ViewstateError);
+                Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.problemViewstate);
                 return;
             }
 
@@ -40,7 +40,7 @@ namespace ALNEVO
                 lastError.GetBaseException().Message.ToLower().Contains("maximum request length exceeded"))
             {
                 Server.ClearError();
-                Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.MaximumRequestExceeded);
+                Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.maximumrequestlengthexceeded);
                 return;
             }
 
@@ -52,7 +52,7 @@ namespace ALNEVO
                     lastError = lastError.GetBaseException();
                     Logic.ErrorLogic.ReportError(lastError, Request.Url.ToString(), recipientAddress);
                     Server.ClearError();
-                    Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.EmailSent);
+                    Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.untrappedError);
                 }
                 catch
                 { }

@@ -66,7 +66,7 @@ namespace ALNEVO
 
                 /* Find out who the current user is (and check that they can have access) */
                 AccessToken accessToken = AccessLogic.GetAccessToken(config);
-                if (accessToken.AccessLevel == Model.Enums.AccessLevel.Unknown)
+                if (accessToken.AccessLevel == Model.Enums.AccessLevel.noaccess)
                 {
                     if (string.IsNullOrEmpty(Request.Url.Query))
                     {
@@ -87,7 +87,7 @@ namespace ALNEVO
                 fullTextButton.Visible = !config.SuppressFTSearch;
 
                 /* Set up the soft buttons (if they are being set) */
-                if (accessToken.AccessLevel == Model.Enums.AccessLevel.IncludeSearchTextBox ||
+                if (accessToken.AccessLevel == Model.Enums.AccessLevel.maintenanceuser ||
                     accessToken.Group == null || accessToken.Group.ShowSoftKeys == true)
                 {
                     if (config.SoftButtonA != null)
@@ -134,7 +134,7 @@ namespace ALNEVO
                 }
 
                 /* Restore the More/Less toggle from the cookie */
-                if (accessToken.AccessLevel == Model.Enums.AccessLevel.IncludeSearchTextBox ||
+                if (accessToken.AccessLevel == Model.Enums.AccessLevel.maintenanceuser ||
                     accessToken.Group == null || accessToken.Group.ShowMore == true)
                 {
                     if (Request.Cookies["moreLess"] != null && !String.IsNullOrEmpty(Request.Cookies["moreLess"].Value) &&
@@ -174,7 +174,7 @@ namespace ALNEVO
                 }
 
                 /* Show the logout button if appropriate */
-                if (accessToken.AccessLevel == Model.Enums.AccessLevel.IncludeSearchTextBox ||
+                if (accessToken.AccessLevel == Model.Enums.AccessLevel.maintenanceuser ||
                     accessToken.Group == null || accessToken.Group.ShowLogin == true)
                 {
                     if (AccessLogic.IsUserLoggedOn())
@@ -195,7 +195,7 @@ namespace ALNEVO
                 changePassword.Visible = false;
                 if (AccessLogic.IsUserLoggedOn() && config.IsDatabaseUpdateable)
                 {
-                    if (accessToken.AccessLevel == Model.Enums.AccessLevel.IncludeSearchTextBox || 
+                    if (accessToken.AccessLevel == Model.Enums.AccessLevel.maintenanceuser || 
                         accessToken.Group == null || accessToken.Group.ShowChangePassword == true)
                     {
                         changePassword.Visible = true;
@@ -203,7 +203,7 @@ namespace ALNEVO
                }
                 
                /* Show the add icon if appropriate */
-                addAnItem.Visible = config.IsDatabaseUpdateable && accessToken.AccessLevel == Model.Enums.AccessLevel.IncludeSearchTextBox;
+                addAnItem.Visible = config.IsDatabaseUpdateable && accessToken.AccessLevel == Model.Enums.AccessLevel.maintenanceuser;
             }
             else
             {
@@ -353,9 +353,9 @@ namespace ALNEVO
         {
             switch (popularity)
             {
-                case Model.Enums.Popularity.Popular:
+                case Model.Enums.Popularity.popular:
                     return "<img src=\"Images/Popular.gif\" alt=\"Popular item\" title=\"Popular item\"/>";
-                case Model.Enums.Popularity.Obscure:
+                case Model.Enums.Popularity.obscure:
                     return "<img src=\"Images/Obscure.gif\" alt=\"Obscure item\" title=\"Obscure item\"/>";
                 default:
                     return "<img src=\"Images/Normal.gif\" alt=\"\"/>";
@@ -370,7 +370,7 @@ namespace ALNEVO
             }
 
             var accessToken = AccessLogic.GetLocalAccessToken(ViewState);
-            if (accessToken.AccessLevel != Model.Enums.AccessLevel.IncludeSearchTextBox)
+            if (accessToken.AccessLevel != Model.Enums.AccessLevel.maintenanceuser)
             {
                 return string.Empty;
             }
@@ -403,7 +403,7 @@ namespace ALNEVO
             StringBuilder linkText = new StringBuilder();
             foreach (var link in linkList)
             {
-                var href = HttpUtility.HtmlAttributeEncode(link.WebFormattedAddress);
+                var href = link.WebFormattedAddress;
                 var description = HttpUtility.HtmlEncode(link.AddressDescription);
                 if (link.WebLink)
                 {
@@ -471,7 +471,7 @@ namespace ALNEVO
             }
 
             /* Save output for row selection */
-            if (accessToken.AccessLevel == Enums.AccessLevel.IncludeSearchTextBox)
+            if (accessToken.AccessLevel == Enums.AccessLevel.maintenanceuser)
             {
                 var savedSearchResults = new List<int>();
                 foreach (var result in results)
@@ -538,7 +538,7 @@ namespace ALNEVO
             var popularList = new List<SearchResult>();
             for (var index = searchResults.Count - 1; index >= 0; index--)
             {
-                if (searchResults[index].ItemPopularity == Model.Enums.Popularity.Obscure)
+                if (searchResults[index].ItemPopularity == Model.Enums.Popularity.obscure)
                 {
                     popularList.Add(searchResults[index]);
                     searchResults.RemoveAt(index);
@@ -577,7 +577,7 @@ namespace ALNEVO
             Model.ConfigurationValues config = ConfigLogic.GetConfigurationValues(false);
              switch (buttonConfig.Action)
             {
-                case Enums.ButtonAction.ShowLink:
+                case Enums.ButtonAction.documentLookup:
                      int number = 0;   
                      if (Int32.TryParse(buttonConfig.ActionParameter, out number))
                      {
@@ -590,12 +590,12 @@ namespace ALNEVO
                      }
                     Logic.LogLogic.LogAction("SD", buttonConfig.ActionParameter, -1, accessToken, config);
                     break;
-                case Enums.ButtonAction.ShowText:
+                case Enums.ButtonAction.indexLookup:
                     search.Text = buttonConfig.ActionParameter;
                     var errorMessageText = ShowSearchResult(search, false, "SI", accessToken, config);
                     ShowErrorMessage(errorMessageText);
                     break;
-                case Enums.ButtonAction.FollowLink:
+                case Enums.ButtonAction.webLookup:
                     var targetUrl = buttonConfig.ActionParameter;
                     if(targetUrl.StartsWith("~"))
                     {

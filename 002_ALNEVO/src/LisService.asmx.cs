@@ -7,7 +7,7 @@ using Model;
 
 namespace ALNEVO
 {
-	[WebService(Namespace = "http://www.lisvendor.example")]
+	[WebService(Namespace = "http://www.quadevik.com")]
 	[WebServiceBinding(ConformsTo = WsiProfiles.BasicProfile1_1)]
 	[ToolboxItem(false)]
 	public class LISService : System.Web.Services.WebService

@@ -6,7 +6,7 @@ using System.Web.UI.WebControls;
 using System.Web;
 using Logic;
 using Model;
-using Model.Enums;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -35,7 +35,7 @@ namespace ALNEVO
 			{
 				ConfigurationValues configurationValues = ConfigLogic.GetConfigurationValues(false);
 				AccessToken currentUser = AccessLogic.GetAccessToken(configurationValues);
-				if (currentUser.AccessLevel != AccessLevel.maintain)
+				if (currentUser.AccessLevel != AccessLevel.maintenanceuser)
 				{
 					Response.Redirect("ValidateUser.aspx?return=MaintainAttachments.aspx");
 					return;
@@ -57,7 +57,7 @@ namespace ALNEVO
 			{
 				ConfigurationValues configurationValues = ConfigLogic.GetConfigurationValues(false);
 				AccessToken currentUser = AccessLogic.GetAccessToken(configurationValues);
-				if ((currentUser.AccessLevel != AccessLevel.maintain))
+				if ((currentUser.AccessLevel != AccessLevel.maintenanceuser))
 				{
 					Response.Redirect("ValidateUser.aspx?return=MaintainAttachments.aspx");
 					return;

@@ -2,7 +2,7 @@ using System;
 using Logic;
 using System.Text;
 using Model;
-using Model.Enums;
+using static Model.Enums;
 using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 
@@ -25,7 +25,7 @@ namespace ALNEVO
 		{
 			ConfigurationValues configurationValues = ConfigLogic.GetConfigurationValues(false);
 			AccessToken currentUser = AccessLogic.GetAccessToken(configurationValues);
-			if (currentUser.AccessLevel != AccessLevel.maintain)
+			if (currentUser.AccessLevel != AccessLevel.maintenanceuser)
 				Response.Redirect("ValidateUser.aspx?return=MaintainGroups.aspx");
 
 			if (configurationValues.IgnoreUpdates)

@@ -2,7 +2,7 @@ using System;
 using System.Web.UI.HtmlControls;
 using Logic;
 using Model;
-using Model.Enums;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -43,7 +43,7 @@ namespace ALNEVO
 		{
 			ConfigurationValues configurationValues = ConfigLogic.GetConfigurationValues(false);
 			AccessToken currentUser = AccessLogic.GetAccessToken(configurationValues);
-			if (currentUser.AccessLevel != AccessLevel.maintain)
+			if (currentUser.AccessLevel != AccessLevel.maintenanceuser)
 				Response.Redirect("ValidateUser.aspx?return=MaintainUsers.aspx");
 
 			if (configurationValues.IgnoreUpdates)

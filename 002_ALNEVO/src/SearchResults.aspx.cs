@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using Model;
 using Logic;
-using Model.Enums;
+using static Model.Enums;
 
 namespace ALNEVO
 {

@@ -4,7 +4,7 @@ using System.Web.UI.HtmlControls;
 using System.Web.UI.WebControls;
 using Logic;
 using Model;
-using Model.Enums;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -56,7 +56,7 @@ namespace ALNEVO
 					configurationValues = ConfigLogic.GetConfigurationValues(false);
 				}
 				AccessToken currentUser = AccessLogic.GetAccessToken(configurationValues);
-				if (currentUser.AccessLevel == AccessLevel.normal)
+				if (currentUser.AccessLevel == AccessLevel.webuser)
 				{
 					Response.Redirect("ValidateUser.aspx?return=ShowConfigurationValues.aspx");
 					return;

@@ -77,7 +77,7 @@ namespace ALNEVO
 		
                 string testResult = null;
                 bool fileFound = false;
-                configurationFilePath.Text = Logic.ConfigLogic.TestConfigFile(ref testResult, ref fileFound);
+                configurationFilePath.Text = Logic.ConfigLogic.TestConfigFile(out testResult, out fileFound);
                 configurationFileResult.Text = testResult;
                 if(!fileFound)
                 {
@@ -88,7 +88,7 @@ namespace ALNEVO
                     connectionString.Text = "Cannot be determined because of the problem with the configuration file";
                     return;
                 }
-                maintenanceConfigFilePath.Text = Logic.ConfigLogic.TestMaintenanceConfigFile(configurationFilePath.Text, ref testResult, ref fileFound);
+                maintenanceConfigFilePath.Text = Logic.ConfigLogic.TestMaintenanceConfigFile(configurationFilePath.Text, out testResult, out fileFound);
                 maintenanceConfigFileResult.Text = testResult;
 
                 if(!fileFound)
@@ -103,7 +103,7 @@ namespace ALNEVO
                 // Check access by the Maintenance page (due to configuration issues
                 var config = ConfigLogic.GetConfigurationValues(true, true);
                 var accessToken = AccessLogic.GetAccessToken(config);
-                if (accessToken.AccessLevel == Model.Enums.AccessLevel.Unknown)
+                if (accessToken.AccessLevel == Model.Enums.AccessLevel.noaccess)
                 {
                     Response.Redirect("ValidateUser.aspx?return=TestFileReferences.aspx");
                     return;
@@ -130,7 +130,7 @@ namespace ALNEVO
                 {
                     connectionString.Text = config.ConnectionString;
                     connectionStringDialogue.Text = config.ConnectionStringDialogue;
-                    databaseFilePath.Text = Logic.ConfigLogic.TestDatabaseFile(config.ConnectionString, ref testResult);
+                    databaseFilePath.Text = Logic.ConfigLogic.TestDatabaseFile(config.ConnectionString, out testResult);
                     databaseResult.Text = testResult;
                 }
                 databaseOpenResult.Text = Logic.ConfigLogic.TryDatabaseOpen(config);

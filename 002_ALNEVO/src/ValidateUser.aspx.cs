@@ -6,7 +6,7 @@ using System.Configuration;
 
 using Model;
 using Logic;
-using Model.Enums;
+using static Model.Enums;
 
 namespace ALNEVO
 {
@@ -45,9 +45,9 @@ namespace ALNEVO
             {
                 ConfigurationValues config = ConfigLogic.GetConfigurationValues(false);
                 AccessLevel acLevel = AccessLogic.IsIdPasswordValid(txtUserId.Text, txtPassword.Text, config);
-                if (acLevel != AccessLevel.NoAccess)
+                if (acLevel != AccessLevel.noaccess)
                 {
-                    if (acLevel == AccessLevel.SelectedGroupOnly)
+                    if (acLevel == AccessLevel.webuser)
                     { AccessLogic.AllowAccess(txtUserId.Text, acLevel, AccessLogic.GetGroupForUser(txtUserId.Text, config)); }
                     else
                     { AccessLogic.AllowAccess(txtUserId.Text, acLevel, (LisGroup)null); }

@@ -1,0 +1,1 @@
+<%@ Page Language="C#" Inherits="ALNEVO.EditGroup" %><asp:Literal ID="response" runat="server" />

@@ -1,0 +1,1 @@
+<%@ Page Language="C#" Inherits="ALNEVO.EditUser" %><asp:Literal ID="response" runat="server" />

@@ -1,0 +1,1 @@
+<%@ Page Language="C#" Inherits="ALNEVO.GetUserList" ContentType="text/xml" %>
