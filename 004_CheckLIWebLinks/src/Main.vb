@@ -255,12 +255,12 @@ Public Class Main
             End If
 
             If sCheckFile.ToUpper.StartsWith("HTTP://SOLNETIX") Then
-                If sCheckFile.Length > 12 AndAlso sCheckFile.Substring(12, 1) = "?" Then
+                If sCheckFile.Length > 15 AndAlso sCheckFile.Substring(15, 1) = "?" Then
                     'Just runs a search so don't follow it
                     GoTo NextLink
                 End If
                 sExtraLocation = ""
-                For ixExtract As Integer = 12 To sCheckFile.Length - 1
+                For ixExtract As Integer = 15 To sCheckFile.Length - 1
                     sExtraLocation = sExtraLocation & sCheckFile.Substring(ixExtract, 1)
                 Next
                 Dim sProblem As String = ""

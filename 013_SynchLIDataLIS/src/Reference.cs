@@ -13,7 +13,7 @@ namespace SynchLIData.LIS {
     /// </summary>
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Web.Services.WebServiceBindingAttribute(Name="LISServiceSoap", Namespace="http://www.info-library.example")]
+    [System.Web.Services.WebServiceBindingAttribute(Name="LISServiceSoap", Namespace="http://www.quadevik.com")]
     public class LISService : System.Web.Services.Protocols.SoapHttpClientProtocol {
         
         public LISService() {
@@ -27,7 +27,7 @@ namespace SynchLIData.LIS {
         /// expects. Wrapped style puts the parameters inside one element named after the operation,
         /// so changing any of these values stops the server from matching the request.
         /// </summary>
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/GetBasicItemList", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/GetBasicItemList", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public BasicItemData[] GetBasicItemList(string userId, string password) {
             // The string passed to Invoke is matched against the name of a method on this class
             // that carries SoapDocumentMethodAttribute, so it must stay equal to the C# method
@@ -60,7 +60,7 @@ namespace SynchLIData.LIS {
             return ((BasicItemData[])(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/GetBasicItemList2", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/GetBasicItemList2", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public BasicItemData[] GetBasicItemList2(string userId, string password) {
             object[] results = this.Invoke("GetBasicItemList2", new object[] {
                         userId,
@@ -79,7 +79,7 @@ namespace SynchLIData.LIS {
             return ((BasicItemData[])(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/GetItem", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/GetItem", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public LisEntry GetItem(string userId, string password, int itemId) {
             object[] results = this.Invoke("GetItem", new object[] {
                         userId,
@@ -100,7 +100,7 @@ namespace SynchLIData.LIS {
             return ((LisEntry)(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/GetItem2", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/GetItem2", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public LisEntry GetItem2(string userId, string password, int itemId) {
             object[] results = this.Invoke("GetItem2", new object[] {
                         userId,
@@ -121,7 +121,7 @@ namespace SynchLIData.LIS {
             return ((LisEntry)(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/DeleteItem", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/DeleteItem", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public void DeleteItem(string userId, string password, int itemId) {
             // A void operation returns nothing useful, so success can only be inferred from the
             // absence of an exception.
@@ -146,7 +146,7 @@ namespace SynchLIData.LIS {
         /// The whole entry is sent as it stands, including all links, index entries and excluded
         /// groups.
         /// </summary>
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/UpdateItem", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/UpdateItem", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public void UpdateItem(string userId, string password, LisEntry entry) {
             this.Invoke("UpdateItem", new object[] {
                         userId,
@@ -169,7 +169,7 @@ namespace SynchLIData.LIS {
         /// The entry is sent as built by the caller. No id is returned, so the caller cannot learn
         /// from this call which id the service used.
         /// </summary>
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/AddItem", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/AddItem", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public void AddItem(string userId, string password, LisEntry entry) {
             this.Invoke("AddItem", new object[] {
                         userId,
@@ -191,7 +191,7 @@ namespace SynchLIData.LIS {
         /// <summary>
         /// The cast from element zero assumes the service always answers with a boolean.
         /// </summary>
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/IsEntryInDatabase", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/IsEntryInDatabase", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public bool IsEntryInDatabase(string userId, string password, int itemId) {
             object[] results = this.Invoke("IsEntryInDatabase", new object[] {
                         userId,
@@ -215,7 +215,7 @@ namespace SynchLIData.LIS {
         /// <summary>
         /// The full user array travels in one message, so its size grows with the number of users.
         /// </summary>
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/UpdateLisUsers", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/UpdateLisUsers", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public void UpdateLisUsers(string userId, string password, LisUser[] lisUsers) {
             this.Invoke("UpdateLisUsers", new object[] {
                         userId,
@@ -234,7 +234,7 @@ namespace SynchLIData.LIS {
             this.EndInvoke(asyncResult);
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/UpdateLisWebUsers", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/UpdateLisWebUsers", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public void UpdateLisWebUsers(string userId, string password, LisUser[] lisUsers) {
             this.Invoke("UpdateLisWebUsers", new object[] {
                         userId,
@@ -253,7 +253,7 @@ namespace SynchLIData.LIS {
             this.EndInvoke(asyncResult);
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/GetWebReferences", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/GetWebReferences", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public WebReference[] GetWebReferences(string userId, string password, int startAt, int endAt) {
             // The service decides how startAt and endAt bound the returned range, and the two
             // values travel in this order.
@@ -278,7 +278,7 @@ namespace SynchLIData.LIS {
             return ((WebReference[])(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/GetWebUsers", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/GetWebUsers", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public LisUser[] GetWebUsers(string userId, string password) {
             object[] results = this.Invoke("GetWebUsers", new object[] {
                         userId,
@@ -297,7 +297,7 @@ namespace SynchLIData.LIS {
             return ((LisUser[])(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/GetMaintenanceUsers", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/GetMaintenanceUsers", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public LisUser[] GetMaintenanceUsers(string userId, string password) {
             object[] results = this.Invoke("GetMaintenanceUsers", new object[] {
                         userId,
@@ -316,7 +316,7 @@ namespace SynchLIData.LIS {
             return ((LisUser[])(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/GetGroupList", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/GetGroupList", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public LisGroup[] GetGroupList(string userId, string password) {
             object[] results = this.Invoke("GetGroupList", new object[] {
                         userId,
@@ -335,7 +335,7 @@ namespace SynchLIData.LIS {
             return ((LisGroup[])(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/GetGroupHideList", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/GetGroupHideList", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public LisHide[] GetGroupHideList(string userId, string password) {
             object[] results = this.Invoke("GetGroupHideList", new object[] {
                         userId,
@@ -354,7 +354,7 @@ namespace SynchLIData.LIS {
             return ((LisHide[])(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/AddUpdateGroupList", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/AddUpdateGroupList", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public void AddUpdateGroupList(string userId, string password, LisGroup[] newGroups) {
             this.Invoke("AddUpdateGroupList", new object[] {
                         userId,
@@ -373,7 +373,7 @@ namespace SynchLIData.LIS {
             this.EndInvoke(asyncResult);
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/CleanGroupList", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/CleanGroupList", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public void CleanGroupList(string userId, string password, LisGroup[] newGroups) {
             this.Invoke("CleanGroupList", new object[] {
                         userId,
@@ -392,7 +392,7 @@ namespace SynchLIData.LIS {
             this.EndInvoke(asyncResult);
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/UpdateHides", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/UpdateHides", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public void UpdateHides(string userId, string password, LisHide[] newHides) {
             this.Invoke("UpdateHides", new object[] {
                         userId,
@@ -411,7 +411,7 @@ namespace SynchLIData.LIS {
             this.EndInvoke(asyncResult);
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/HasGroups", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/HasGroups", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public bool HasGroups(string userId, string password) {
             object[] results = this.Invoke("HasGroups", new object[] {
                         userId,
@@ -430,7 +430,7 @@ namespace SynchLIData.LIS {
             return ((bool)(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/TestIdAndPassword", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/TestIdAndPassword", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public bool TestIdAndPassword(string userId, string password) {
             object[] results = this.Invoke("TestIdAndPassword", new object[] {
                         userId,
@@ -449,7 +449,7 @@ namespace SynchLIData.LIS {
             return ((bool)(results[0]));
         }
         
-        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.info-library.example/IsDatabaseSynchronisable", RequestNamespace="http://www.info-library.example", ResponseNamespace="http://www.info-library.example", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/IsDatabaseSynchronisable", RequestNamespace="http://www.quadevik.com", ResponseNamespace="http://www.quadevik.com", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public bool IsDatabaseSynchronisable() {
             // This is the only operation sent without credentials, so the parameter array is
             // empty. The array must still be supplied, not null.
@@ -478,7 +478,7 @@ namespace SynchLIData.LIS {
     /// Public fields are written as XML elements named after the fields, in declaration order.
     /// Renaming, reordering or removing a field changes the wire format the service reads.
     /// </summary>
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.info-library.example")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.quadevik.com")]
     public class BasicItemData {
         
         /// <summary>
@@ -499,7 +499,7 @@ namespace SynchLIData.LIS {
     /// Each hide pairs one item id with one group id string. The same pair listed twice is passed
     /// to the service unchanged.
     /// </summary>
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.info-library.example")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.quadevik.com")]
     public class LisHide {
         
         public int ItemId;
@@ -510,7 +510,7 @@ namespace SynchLIData.LIS {
         public string GroupId;
     }
     
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.info-library.example")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.quadevik.com")]
     public class WebReference {
         
         public string Url;
@@ -526,7 +526,7 @@ namespace SynchLIData.LIS {
         public int SequenceNumber;
     }
     
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.info-library.example")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.quadevik.com")]
     public class LisGroup {
         
         public string GroupId;
@@ -545,7 +545,7 @@ namespace SynchLIData.LIS {
         public bool ShowChangePassword;
     }
     
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.info-library.example")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.quadevik.com")]
     public class LisUser {
         
         public string UserId;
@@ -559,7 +559,7 @@ namespace SynchLIData.LIS {
         public LisGroup BelongsTo;
     }
     
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.info-library.example")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.quadevik.com")]
     public class LisLink {
         
         /// <summary>
@@ -580,7 +580,7 @@ namespace SynchLIData.LIS {
     /// This is the full item exchanged by GetItem, AddItem and UpdateItem, unlike BasicItemData,
     /// which holds only the id and last change time.
     /// </summary>
-    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.info-library.example")]
+    [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://www.quadevik.com")]
     public class LisEntry {
         
         public int ItemId;

@@ -383,6 +383,13 @@ Namespace LIS
         End Sub
         
         '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/IsAttachmentPresent", RequestNamespace:="http://www.quadevik.com", ResponseNamespace:="http://www.quadevik.com", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function IsAttachmentPresent(ByVal userId As String, ByVal password As String, ByVal attachmentName As String) As Boolean
+            Dim results() As Object = Me.Invoke("IsAttachmentPresent", New Object() {userId, password, attachmentName})
+            Return CType(results(0),Boolean)
+        End Function
+        
+        '''<remarks/>
         <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.quadevik.com/HasGroups", RequestNamespace:="http://www.quadevik.com", ResponseNamespace:="http://www.quadevik.com", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function HasGroups(ByVal userId As String, ByVal password As String) As Boolean
             ' Nothing from the reply converts to False, so a missing value reads as "no groups".

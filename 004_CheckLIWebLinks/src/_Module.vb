@@ -1,0 +1,5 @@
+Module _Module
+
+    Public versionNumber As String = "v4.0"
+
+End Module
