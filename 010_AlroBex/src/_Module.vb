@@ -10,6 +10,7 @@ Module _Module
     Public database As liDB
     Public currentUser As String
     Public versionNumber As String = "v5.0"
+    Public currentScaleFactor As Double = 1.0
 
     <STAThread()> _
     Public Sub Main()
@@ -35,7 +36,22 @@ Module _Module
             database.CloseResults()
         Else
             database.CloseResults()
-            ' If user not in data, ask for password to over-ride
+            ' If user not in data, ask for password to over-ride. The User dialog takes its window
+            ' settings from the settings file that DatabaseLocation reads; missing ones stay blank.
+            xmlControlData = New XmlDocument
+            xmlControlData.XmlResolver = Nothing
+            Try
+                If File.Exists(Application.StartupPath & "\LocalInformation.xml") Then
+                    xmlControlData.Load(Application.StartupPath & "\LocalInformation.xml")
+                Else
+                    xmlControlData.Load("C:\Program Files\WELTENOR\LordeNor\LocalInformation.xml")
+                End If
+            Catch ex As Exception
+                xmlControlData.LoadXml("<LocalInformation />")
+            End Try
+            For Each setting As String In New String() {"formWidth", "formTop", "formLeft"}
+                If xmlControlData.DocumentElement.SelectSingleNode(setting) Is Nothing Then xmlControlData.DocumentElement.AppendChild(xmlControlData.CreateElement(setting))
+            Next
             Dim selectUser As New User()
             If selectUser.ShowDialog = DialogResult.Abort Then Exit Sub
         End If
