@@ -27,7 +27,7 @@
 lisGrid("#attachments", "GetAttachmentList.aspx", "EditAttachment.aspx", ["Name", "Anonymous users", "Size", "Link"],
     [{ name: "AttachmentName", width: 300, editable: true, editrules: { required: true } },
      { name: "Available2Anonymous", width: 120, editable: true, formatter: "checkbox", edittype: "checkbox", editoptions: { value: "on:off" } },
-     { name: "Size", width: 100 }, { name: "Link", width: 80 }], { add: false });
+     { name: "Size", width: 100 }, { name: "Link", width: 80, formatter: function (link) { return link; } }], { add: false });
 </script>
 </body>
 </html>

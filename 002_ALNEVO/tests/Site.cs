@@ -14,38 +14,44 @@ using Xunit;
 
 namespace ALNEVO.Tests
 {
-    /// <summary>Starts the site with start-site.sh unless it already answers on 127.0.0.1:54141, and stops what it started.</summary>
-    public sealed class SiteFixture : IDisposable
+    /// <summary>Starts the site with start-site.sh (and the script's option, e.g. "--sql ") unless it already answers on its
+    /// port of 127.0.0.1, and stops what it started.</summary>
+    public class SiteFixture : IDisposable
     {
         public static readonly string SiteFolder = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../src"));
+        private readonly string option;
         private readonly bool started;
 
-        public SiteFixture()
+        public SiteFixture() : this(54141, "") { }
+
+        protected SiteFixture(int port, string option)
         {
-            try { new TcpClient("127.0.0.1", 54141).Close(); }
-            catch (SocketException) { Run("bash", "../start-site.sh --no-build", null); started = true; }
+            this.option = option;
+            try { new TcpClient("127.0.0.1", port).Close(); }
+            catch (SocketException) { Run("bash", "../start-site.sh " + option + "--no-build", null); started = true; }
         }
 
         public void Dispose()
         {
-            if (started) Run("bash", "../start-site.sh stop", null);
+            if (started) Run("bash", "../start-site.sh " + option + "stop", null);
         }
 
         /// <summary>A new site database from the blank schema, with the maintenance user ADMIN, then the site's settings reloaded.</summary>
-        public static void NewDatabase(string sql = null)
+        public static void NewDatabase(string sql = null) => NewDatabase(Path.Combine(SiteFolder, "Database", "LocalInformation.mdb"),
+            sql ?? File.ReadAllText(Path.Combine(SiteFolder, "../../database/LocalInformation.sql")), 54141);
+
+        protected static void NewDatabase(string file, string sql, int port)
         {
-            var file = Path.Combine(SiteFolder, "Database", "LocalInformation.mdb");
             File.Delete(file + ".test");
-            Run("sqlite3", "\"" + file + ".test\"", (sql ?? File.ReadAllText(Path.Combine(SiteFolder, "../../database/LocalInformation.sql")))
-                + "\nINSERT INTO LIUser VALUES ('ADMIN', 'Secret-1');");
+            Run("sqlite3", "\"" + file + ".test\"", sql + "\nINSERT INTO LIUser VALUES ('ADMIN', 'Secret-1');");
             File.Delete(file);
             File.Move(file + ".test", file);
-            new Browser().Get("ShowConfigurationValues.aspx?clearCache=yes");
+            new Browser(port).Get("ShowConfigurationValues.aspx?clearCache=yes");
         }
 
         public static string Sql(string sql) => Run("sqlite3", "\"" + Path.Combine(SiteFolder, "Database", "LocalInformation.mdb") + "\"", sql);
 
-        private static string Run(string program, string arguments, string input)
+        protected static string Run(string program, string arguments, string input)
         {
             var start = new ProcessStartInfo(program, arguments) { WorkingDirectory = SiteFolder, UseShellExecute = false,
                 RedirectStandardInput = true, RedirectStandardOutput = true };
@@ -65,17 +71,24 @@ namespace ALNEVO.Tests
     /// clicked; a value of null clears a field (unticks a box).</summary>
     public sealed class Browser
     {
-        private readonly HttpClient client = new HttpClient(new HttpClientHandler { CookieContainer = new CookieContainer() })
-            { BaseAddress = new Uri("http://127.0.0.1:54141/") };
+        private readonly HttpClient client;
         public HttpResponseMessage Response;
         public string Html;
+
+        public Browser(int port = 54141)
+        {
+            client = new HttpClient(new HttpClientHandler { CookieContainer = new CookieContainer() }) { BaseAddress = new Uri("http://127.0.0.1:" + port + "/") };
+        }
 
         public string Url => Response.RequestMessage.RequestUri.PathAndQuery;
         public string Text => Regex.Replace(HttpUtility.HtmlDecode(Regex.Replace(Regex.Replace(Html, "<script.*?</script>", "", RegexOptions.Singleline), "<[^>]*>", " ")), @"\s+", " ");
 
         public Browser Get(string path) => Send(new HttpRequestMessage(HttpMethod.Get, path));
 
-        public Browser Post(string target, params string[] namesAndValues)
+        public Browser Post(string target, params string[] namesAndValues) => Post(target, null, namesAndValues);
+
+        /// <summary>Posts the form; with a file (field name, file name, content), as multipart form data.</summary>
+        public Browser Post(string target, Tuple<string, string, byte[]> file, params string[] namesAndValues)
         {
             var fields = new Dictionary<string, string>();
             foreach (Match input in Regex.Matches(Html, "<input [^>]*>"))
@@ -90,8 +103,16 @@ namespace ALNEVO.Tests
             for (int i = 0; i < namesAndValues.Length; i += 2)
                 if (namesAndValues[i + 1] == null) fields.Remove(namesAndValues[i]); else fields[namesAndValues[i]] = namesAndValues[i + 1];
             var form = Regex.Match(Html, "<form [^>]*action=\"([^\"]*)\"").Groups[1].Value;
+            HttpContent content = new FormUrlEncodedContent(fields);
+            if (file != null)
+            {
+                var parts = new MultipartFormDataContent();
+                foreach (var field in fields) parts.Add(new StringContent(field.Value), field.Key);
+                parts.Add(new ByteArrayContent(file.Item3), file.Item1, file.Item2);
+                content = parts;
+            }
             return Send(new HttpRequestMessage(HttpMethod.Post, new Uri(Response.RequestMessage.RequestUri, HttpUtility.HtmlDecode(form)))
-                { Content = new FormUrlEncodedContent(fields) });
+                { Content = content });
         }
 
         public Browser LogIn(string userId, string password, string returnTo = "LIS.aspx") =>
