@@ -18,23 +18,23 @@ Public Class CheckTests
         web = "http://127.0.0.1:" & port & "/"
         pages.Prefixes.Add(web)
         pages.Start()
-        Threading.ThreadPool.QueueUserWorkItem(
-            Sub()
-                While pages.IsListening
-                    Try
-                        Dim context As HttpListenerContext = pages.GetContext()
-                        context.Response.StatusCode = If(context.Request.Url.AbsolutePath = "/ok", 200, 404)
-                        context.Response.Close()
-                    Catch
-                    End Try
-                End While
-            End Sub)
+        pages.BeginGetContext(AddressOf Answer, Nothing)
         Site.Sql(Site.Database,
             "INSERT OR REPLACE INTO LIUser VALUES ('cluser', 'clpass');" &
             "INSERT OR REPLACE INTO LIEntry (ItemId, ItemTitle, ItemText, WhenAdded, WhenLastChanged) VALUES " &
             "(7201, 'Links', '', '2024-01-02', '2024-01-02'), (7202, 'Text links', '<a href=""http://solnetix7201"">x</a> <a href=""http://solnetix?fire"">y</a>', '2024-01-02', '2024-01-02');" &
             "INSERT OR REPLACE INTO LILink (LinkId, ItemId, SequenceNumber, WebLink, Address) VALUES " &
             "(7201, 7201, 1, -1, '" & web & "ok'), (7202, 7201, 2, -1, '" & web & "missing'), (7203, 7201, 3, -1, 'http://SOLNETIX7202'), (7204, 7201, 4, -1, 'http://SOLNETIX7299');")
+    End Sub
+
+    Private Sub Answer(request As IAsyncResult)
+        Try
+            Dim context As HttpListenerContext = pages.EndGetContext(request)
+            pages.BeginGetContext(AddressOf Answer, Nothing)
+            context.Response.StatusCode = If(context.Request.Url.AbsolutePath = "/ok", 200, 404)
+            context.Response.Close()
+        Catch
+        End Try
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -64,6 +64,7 @@ Public Class CheckTests
                     Dim form As CheckLIWebLinks.Main = Check("clpass", answers)
                     Assert.Equal("Web links checked: 6", Dialogs.Find(Of Label)(form, "labWebChecked").Text)
                     Assert.Equal("Web links failed: 2", Dialogs.Find(Of Label)(form, "labWebFailed").Text)
+                    form.Close()
                 End Using
             End Sub)
         Dim text As String = File.ReadAllText(report)
@@ -83,6 +84,7 @@ Public Class CheckTests
                     Dim form As CheckLIWebLinks.Main = Check("wrong", answers)
                     Assert.Contains("Invalid user id and/or password.", answers.AllText)
                     Assert.True(Dialogs.Find(Of Button)(form, "btnStart").Enabled)
+                    form.Close()
                 End Using
             End Sub)
     End Sub
