@@ -356,7 +356,7 @@ Public Class CheckLinks
                                     ' It is an internal link. Check that we can find the entry pointed to
                                     If itemURL.ToUpper.StartsWith("HTTP://SOLNETIX") Then
                                         checkReferenceError = ""
-                                        widx = itemURL.ToUpper.IndexOf("SOLNETIX") + 5
+                                        widx = itemURL.ToUpper.IndexOf("SOLNETIX") + 8
                                         If widx >= itemURL.Length Then
                                             ' Catch selection of just http://SOLNETIX string
                                             checkReferenceError = "Internal link is missing its database reference or search parameter"
@@ -495,17 +495,17 @@ Public Class CheckLinks
                             ' Get a string containing all the HTML HREF items in the 
                             internalCheckString = checkLinkOutput(kk).ItemText
                             ' The text is scanned one character at a time, and the match ignores
-                            ' case because of ToLower. Item text shorter than 14 characters runs
+                            ' case because of ToLower. Item text shorter than 17 characters runs
                             ' no iterations, so that entry can never report a failure.
-                            For jj = 0 To internalCheckString.Length - 14
-                                If internalCheckString.Substring(jj).ToLower.StartsWith("http://solnetix") AndAlso (internalCheckString.Substring(jj + 12, 1) <> "?") Then
+                            For jj = 0 To internalCheckString.Length - 17
+                                If internalCheckString.Substring(jj).ToLower.StartsWith("http://solnetix") AndAlso (internalCheckString.Substring(jj + 15, 1) <> "?") Then
                                     ' Found an intenal link and it is not a search
                                     internalId = ""
                                     ' The id runs up to the next apostrophe, double quote or >. If
                                     ' none follows, it runs to the end of the text. Spaces and
                                     ' other characters stay in the id, and it then fails the
                                     ' numeric test.
-                                    For ll = jj + 12 To internalCheckString.Length - 1
+                                    For ll = jj + 15 To internalCheckString.Length - 1
                                         If internalCheckString.Substring(ll, 1) = "'" _
                                             OrElse internalCheckString.Substring(ll, 1) = """" _
                                             OrElse internalCheckString.Substring(ll, 1) = ">" Then
@@ -619,6 +619,11 @@ CloseDown:
         Catch ex As Exception
         End Try
         CheckDB = Nothing
+        Try
+            CheckDB2.Close()
+        Catch ex As Exception
+        End Try
+        CheckDB2 = Nothing
         '
         btnStart.Enabled = True
         Me.Cursor = Cursors.Default

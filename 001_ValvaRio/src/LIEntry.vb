@@ -31,6 +31,7 @@ Public Class LIEntry
     Private WithEvents mWebLinks As New WebLinks
     Private WithEvents mDocumentLinks As New DocumentLinks
     Public Event TitleChanged As System.EventHandler
+    Public Event IsValidChanged As System.EventHandler
 
     ''' <summary>
     ''' One stored child row as read at the start of Save: its id, whether a listed item matched it,
@@ -294,6 +295,7 @@ Public Class LIEntry
             End Try
             If Not Database.HasRows Then
                 Database.CloseResults()
+                Database.Rollback()
                 Throw New Exception("Cannot find entry we just added to the database.")
             End If
             Database.Read()
@@ -386,6 +388,7 @@ Public Class LIEntry
                 End Try
                 If Not Database.HasRows Then
                     Database.CloseResults()
+                    Database.Rollback()
                     Throw New Exception("Cannot find link we just added to the database.")
                 End If
                 Database.Read()
@@ -438,6 +441,7 @@ Public Class LIEntry
                 End Try
                 If Not Database.HasRows Then
                     Database.CloseResults()
+                    Database.Rollback()
                     Throw New Exception("Cannot find link we just added to the database.")
                 End If
                 Database.Read()
@@ -549,6 +553,7 @@ NextOuterLoop:
                 End Try
                 If Not Database.HasRows Then
                     Database.CloseResults()
+                    Database.Rollback()
                     Throw New Exception("Cannot find index entry we just added to the database.")
                 End If
                 Database.Read()
@@ -758,6 +763,7 @@ NextOuterLoop:
             If (mTitle <> Value) Then
                 mTitle = Value
                 RaiseEvent TitleChanged(Me, New System.EventArgs)
+                RaiseEvent IsValidChanged(Me, New System.EventArgs)
                 If Not mHasChanged Then
                     mHasChanged = True
                     RaiseEvent HasChangedChanged(Me, New System.EventArgs)
@@ -774,6 +780,7 @@ NextOuterLoop:
             If (mReference <> Value) Then
                 mReference = Value
                 RaiseEvent ReferenceChanged(Me, New System.EventArgs)
+                RaiseEvent IsValidChanged(Me, New System.EventArgs)
                 If Not mHasChanged Then
                     mHasChanged = True
                     RaiseEvent HasChangedChanged(Me, New System.EventArgs)
@@ -816,6 +823,7 @@ NextOuterLoop:
                 ' it.
                 If IsDate(mReviewDate) Then mReviewDate = CDate(mReviewDate).ToString("d MMMM yyyy")
                 RaiseEvent ReviewDateChanged(Me, New System.EventArgs)
+                RaiseEvent IsValidChanged(Me, New System.EventArgs)
                 If Not mHasChanged Then
                     mHasChanged = True
                     RaiseEvent HasChangedChanged(Me, New System.EventArgs)

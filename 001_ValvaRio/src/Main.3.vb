@@ -272,6 +272,11 @@ Partial Public Class Main
         ' does get updated when we save so if we do another save without exiting the form
         ' all the date-times get updated correctly
         DatabaseEntry.Save(database, CurrentUser, stopListItems, numberOfStopListItems)
+        ' A new entry joins the results once saved, so the label, Cancel and Delete treat it as stored.
+        If SearchResults.NumberOfResults = 0 Then
+            SearchResults.Add(CInt(DatabaseEntry.DataKeyField))
+            btnDelete.Enabled = True
+        End If
     End Sub
 
 #End Region

@@ -791,7 +791,14 @@ BuildStatement:
 
 #Region " Exit routine "
 
+    ''' <summary>
+    ''' Set once the close is decided. Mono's Application.Exit, unlike .NET's, raises Closing again
+    ''' when it is called from this handler, and that nested call must do nothing.
+    ''' </summary>
+    Private exiting As Boolean = False
+
     Private Sub Main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+        If exiting Then Exit Sub
         'Do they want to save their work?
         If CantOverwrite() Then
             e.Cancel = True
@@ -815,6 +822,7 @@ BuildStatement:
         Catch e2 As Exception
             'Just in case 
         End Try
+        exiting = True
         Application.Exit()
         Exit Sub
     End Sub

@@ -211,7 +211,7 @@ Partial Public Class Main
             ' make sure that there is something after the solnetix
             Dim searchtext As String
             Dim dbRefNumber As String
-            Dim x As Object = ShowAddress.ToUpper.IndexOf("SOLNETIX") + 5
+            Dim x As Object = ShowAddress.ToUpper.IndexOf("SOLNETIX") + 8
             If x >= ShowAddress.Length Then
                 MessageBox.Show("Internal link to address '" + ShowAddress + "' is missing its reference number or search parameter." + ControlChars.CrLf + "Format should be SOLNETIX<database reference> or SOLNETIX?<search parameter>", "Invalid internal link", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub

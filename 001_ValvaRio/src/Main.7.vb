@@ -70,7 +70,7 @@ Partial Public Class Main
         Dim jj As Integer
         Dim InsideTag As Boolean = False
         Dim OneIndexEntry As IndexEntry
-        For jj = 0 To txtItemText.SelectionLength - 1
+        For jj = 0 To txtItemText.SelectedText.Length - 1
             mychar = txtItemText.SelectedText.Substring(jj, 1).ToLower
             If mychar = "<" Then
                 InsideTag = True
@@ -85,7 +85,7 @@ Partial Public Class Main
                 End If
                 InsideTag = False
                 words = words & " "
-            ElseIf Not InsideTag AndAlso (((mychar >= "a") And (mychar <= "z")) Or (InsideTag And (mychar >= "0") And (mychar <= "9"))) Then
+            ElseIf Not InsideTag AndAlso (((mychar >= "a") And (mychar <= "z")) Or ((mychar >= "0") And (mychar <= "9"))) Then
                 words = words & mychar
             Else
                 words = words & " "
@@ -128,7 +128,7 @@ Partial Public Class Main
         words = String.Empty
         Dim jj As Integer
         Dim OneIndexEntry As IndexEntry
-        For jj = 0 To txtItemText.SelectionLength - 1
+        For jj = 0 To txtItemText.SelectedText.Length - 1
             mychar = txtItemText.SelectedText.Substring(jj, 1).ToLower
             ' Unlike single-word indexing, digits are kept here and no stop-list, prefix or length
             ' check is applied.

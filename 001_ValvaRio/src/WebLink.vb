@@ -191,7 +191,7 @@ Public Class WebLink
                 ' Check that the internal link is pointing to a particular record
                 Dim strTemp As String
                 Dim intTemp As Object
-                intTemp = strAddress.ToUpper.IndexOf("SOLNETIX") + 5
+                intTemp = strAddress.ToUpper.IndexOf("SOLNETIX") + 8
                 If intTemp >= strAddress.Length Then
                     Return "Internal link is missing its database reference or search parameter."
                 Else

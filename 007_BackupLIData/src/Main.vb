@@ -382,13 +382,6 @@ Module Main
     End Function
 
     ''' <summary>
-    ''' Doubles single quotes so the value can sit inside a '...' SQL literal.
-    ''' </summary>
-    Private Function SqlSafe(ByVal text As String) As String
-        Return text.Replace("'", "''")
-    End Function
-
-    ''' <summary>
     ''' Gives the Access literal true or false. The value goes through CBool, so it must be text
     ''' CBool accepts, such as "True", "False" or a number.
     ''' </summary>
