@@ -54,7 +54,7 @@ Public Class TaskPane
         Dim y As Integer = AutoScrollPosition.Y + gap
         For Each frame As TaskFrame In Frames()
             y += CaptionHeight
-            frame.SetBounds(AutoScrollPosition.X + sideMargin, y, Math.Max(0, ClientSize.Width - 2 * sideMargin), frame.Height)
+            frame.SetBounds(AutoScrollPosition.X + sideMargin, y, Math.Max(0, ClientSize.Width - 2 * sideMargin), 0, BoundsSpecified.Location Or BoundsSpecified.Width)
             y += frame.Height + gap
         Next
         layingOut = False
