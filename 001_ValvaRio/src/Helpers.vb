@@ -1,6 +1,5 @@
 ''' <summary>
-''' Text helpers for building search terms. Nothing here touches a form or the database,
-''' so another program may compile this file too.
+''' Text helpers for building search terms.
 ''' </summary>
 Public Module Helpers
 

@@ -10,7 +10,7 @@ Module FormScaling
     ''' screen (the live zoom of the scale dialog); without it, the caller places the window itself.
     ''' </summary>
     Public Sub ScaleForm(ByVal form As Form, ByVal factor As Double, Optional ByVal keepOnScreen As Boolean = False)
-        If form Is Nothing OrElse factor <= 0 OrElse factor = 1 Then Exit Sub
+        If factor = 1 Then Exit Sub
         form.SuspendLayout()
         ScaleFonts(form, factor)
         form.Scale(New SizeF(CSng(factor), CSng(factor)))

@@ -42,7 +42,7 @@ Public Class CheckTests
         Site.Sql(Site.Database, "DELETE FROM LILink WHERE ItemId = 7201; DELETE FROM LIEntry WHERE ItemId IN (7201, 7202); DELETE FROM LIUser WHERE UserId = 'cluser';")
     End Sub
 
-    Private Shared Function Check(password As String, answers As Dialogs) As CheckLIWebLinks.Main
+    Private Shared Function Check(password As String) As CheckLIWebLinks.Main
         Dim form As New CheckLIWebLinks.Main
         form.Show()
         Dialogs.Find(Of TextBox)(form, "txtUrl").Text = Site.Url
@@ -61,7 +61,7 @@ Public Class CheckTests
         Dialogs.OnOwnThread(
             Sub()
                 Using answers As New Dialogs()
-                    Dim form As CheckLIWebLinks.Main = Check("clpass", answers)
+                    Dim form As CheckLIWebLinks.Main = Check("clpass")
                     Assert.Equal("Web links checked: 6", Dialogs.Find(Of Label)(form, "labWebChecked").Text)
                     Assert.Equal("Web links failed: 2", Dialogs.Find(Of Label)(form, "labWebFailed").Text)
                     form.Close()
@@ -81,7 +81,7 @@ Public Class CheckTests
         Dialogs.OnOwnThread(
             Sub()
                 Using answers As New Dialogs()
-                    Dim form As CheckLIWebLinks.Main = Check("wrong", answers)
+                    Dim form As CheckLIWebLinks.Main = Check("wrong")
                     Assert.Contains("Invalid user id and/or password.", answers.AllText)
                     Assert.True(Dialogs.Find(Of Button)(form, "btnStart").Enabled)
                     form.Close()

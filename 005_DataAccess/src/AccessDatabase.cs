@@ -1983,7 +1983,7 @@ namespace DataAccess
         /// </summary>
         /// <param name="data">A pointer to the current OleDbDataReader</param>
         /// <returns>The populated search result object</returns>
-        private static SearchResult PopulateSearchResult(OleDbDataReader data, bool isRequiresPTagsMissing)
+        internal static SearchResult PopulateSearchResult(IDataRecord data, bool isRequiresPTagsMissing)
         {
             SearchResult result = new SearchResult();
             result.ItemId = data.GetInt32(data.GetOrdinal("ItemId"));

@@ -6,9 +6,9 @@ Imports System.Net.Sockets
 ''' with the sqlite3 command.
 ''' </summary>
 Public Module Site
-    Public ReadOnly Url As String = If(Environment.GetEnvironmentVariable("LIS_SERVICE_URL"), "http://127.0.0.1:54141/LisService.asmx")
-    Public ReadOnly Database As String = If(Environment.GetEnvironmentVariable("LIS_SITE_DATABASE"),
-        Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../002_ALNEVO/src/Database/LocalInformation.mdb")))
+    Public ReadOnly Url As String = "http://127.0.0.1:54141/LisService.asmx"
+    Public ReadOnly Database As String =
+        Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../002_ALNEVO/src/Database/LocalInformation.mdb"))
 
     ''' <summary>Fails the test at once, saying so, when nothing answers at the site's address.</summary>
     Public Sub Required()

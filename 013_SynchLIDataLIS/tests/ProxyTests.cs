@@ -13,9 +13,9 @@ using Xunit;
 // The 013 proxy against the running site (002_ALNEVO/start-site.sh), whose database the tests seed
 // with the sqlite3 command.
 public class ProxyTests : IDisposable {
-  static readonly string Url = Environment.GetEnvironmentVariable("LIS_SERVICE_URL") ?? "http://127.0.0.1:54141/LisService.asmx";
-  static readonly string Database = Environment.GetEnvironmentVariable("LIS_SITE_DATABASE")
-    ?? Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../002_ALNEVO/src/Database/LocalInformation.mdb"));
+  const string Url = "http://127.0.0.1:54141/LisService.asmx";
+  static readonly string Database =
+    Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../002_ALNEVO/src/Database/LocalInformation.mdb"));
   const string User = "syuser", Password = "sypass";
   readonly LISService service = new LISService { Url = Url };
 

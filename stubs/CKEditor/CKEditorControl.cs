@@ -23,7 +23,6 @@ namespace CKEditor.NET
         }
     }
 
-    [ValidationProperty("Text")]
     public class CKEditorControl : WebControl, IPostBackDataHandler
     {
         public CKEditorControl() : base(HtmlTextWriterTag.Textarea) { config = new CKEditorConfig(ViewState); }

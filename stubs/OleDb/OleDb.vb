@@ -92,8 +92,6 @@ Namespace Global.System.Data.OleDb
     End Class
 
     Friend Class OleDbParameter
-        Public Property ParameterName As String
-        Public Property OleDbType As OleDbType
         Public Property Value As Object
     End Class
 
@@ -101,12 +99,12 @@ Namespace Global.System.Data.OleDb
         Friend ReadOnly Items As New List(Of OleDbParameter)
 
         Public Function Add(ByVal parameterName As String, ByVal oleDbType As OleDbType) As OleDbParameter
-            Items.Add(New OleDbParameter With {.ParameterName = parameterName, .OleDbType = oleDbType})
+            Items.Add(New OleDbParameter())
             Return Items.Last()
         End Function
 
         Public Function AddWithValue(ByVal parameterName As String, ByVal value As Object) As OleDbParameter
-            Items.Add(New OleDbParameter With {.ParameterName = parameterName, .Value = value})
+            Items.Add(New OleDbParameter With {.Value = value})
             Return Items.Last()
         End Function
 

@@ -91,7 +91,7 @@ Namespace Global.System.Data.SqlClient
             {"\bnvarchar\b(\s*\(\s*\d+\s*\))?", "$0 COLLATE NOCASE"}}
 
         Public Property CommandText As String
-        Public Property Connection As SqlConnection
+        Private ReadOnly Property Connection As SqlConnection
         Public Property Transaction As SqlTransaction
         Public ReadOnly Property Parameters As New SqlParameterCollection()
 

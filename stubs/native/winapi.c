@@ -9,6 +9,4 @@ int SetWindowsHookEx(int idHook, void *hookProc, void *hInstance, int threadId) 
 
 int CallNextHookEx(int hHook, int nCode, int wParam, void *lParam) { return 0; }
 
-int UnhookWindowsHookEx(int hHook) { return 1; }
-
 int GetAsyncKeyState(long long vKey) { return 0; }
