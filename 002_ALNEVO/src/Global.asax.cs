@@ -29,7 +29,8 @@ namespace ALNEVO
                 return;
             }
             if (lastError.Message.ToLower().Contains("viewstate") || 
-                (lastError.GetBaseException() != null && lastError.GetBaseException().Message.ToLower().Contains("viewstate")))
+                (lastError.GetBaseException() != null && (lastError.GetBaseException().Message.ToLower().Contains("viewstate") ||
+                    lastError.GetBaseException().Message.ToLower().Contains("unable to validate data"))))
             {
                 Server.ClearError();
                 Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.problemViewstate);
@@ -37,7 +38,8 @@ namespace ALNEVO
             }
 
             if (lastError.GetBaseException() != null &&
-                lastError.GetBaseException().Message.ToLower().Contains("maximum request length exceeded"))
+                (lastError.GetBaseException().Message.ToLower().Contains("maximum request length exceeded") ||
+                 lastError.GetBaseException().Message.ToLower().Contains("upload size exceeds httpruntime limit")))
             {
                 Server.ClearError();
                 Logic.ErrorLogic.InternalError(Model.Enums.InternalErrorCode.maximumrequestlengthexceeded);

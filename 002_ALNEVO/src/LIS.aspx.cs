@@ -579,6 +579,7 @@ namespace ALNEVO
             {
                 case Enums.ButtonAction.documentLookup:
                      int number = 0;   
+                     Logic.LogLogic.LogAction("SD", buttonConfig.ActionParameter, -1, accessToken, config);
                      if (Int32.TryParse(buttonConfig.ActionParameter, out number))
                      {
                          var errorMessage = ShowSingleItem(buttonConfig.ActionParameter, accessToken, config);
@@ -588,7 +589,6 @@ namespace ALNEVO
                      {
                          Response.Redirect(Logic.ItemLogic.ReformatDocumentLink(buttonConfig.ActionParameter, config));
                      }
-                    Logic.LogLogic.LogAction("SD", buttonConfig.ActionParameter, -1, accessToken, config);
                     break;
                 case Enums.ButtonAction.indexLookup:
                     search.Text = buttonConfig.ActionParameter;

@@ -56,7 +56,7 @@ namespace ALNEVO
 					configurationValues = ConfigLogic.GetConfigurationValues(false);
 				}
 				AccessToken currentUser = AccessLogic.GetAccessToken(configurationValues);
-				if (currentUser.AccessLevel == AccessLevel.webuser)
+				if (currentUser.AccessLevel == AccessLevel.noaccess)
 				{
 					Response.Redirect("ValidateUser.aspx?return=ShowConfigurationValues.aspx");
 					return;
@@ -118,7 +118,7 @@ namespace ALNEVO
 					alternateSearchPageHelpText.Text = this.ConvertValuePairListToTable(configurationValues.AlternateSearchPageHelpList, "Group id",
 						"Alternate search page help", true, "There is no alternate search page help text defined. To activate this feature add a web.config AlternateSearchPageHelpList setting.");
 					alternateSplashPageText.Text = this.ConvertValuePairListToTable(configurationValues.AlternateSplashTextList, "Group id",
-						"Alternate splash page text", true, "There is no alternate splash page text defined. To activate this feature add a web.config AlternateSplashPageTextList setting.");
+						"Alternate splash page text", true, "There is no alternate splash page text defined. To activate this feature add a web.config AlternateSplashTextList setting.");
 				}
 				else
 				{

@@ -18,7 +18,7 @@ namespace ALNEVO.Tests
     /// port of 127.0.0.1, and stops what it started.</summary>
     public class SiteFixture : IDisposable
     {
-        public static readonly string SiteFolder = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../src"));
+        public static readonly string SiteFolder = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "../../../../../002_ALNEVO/src"));
         private readonly string option;
         private readonly bool started;
 

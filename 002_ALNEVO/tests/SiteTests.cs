@@ -4,6 +4,7 @@ using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Threading.Tasks;
 using Xunit;
 
@@ -91,6 +92,22 @@ namespace ALNEVO.Tests
             Assert.Contains("class=\"softButton highlightButton\"", b.Html);
             Assert.Equal(2, b.Post("softButtonA").Titles.Length);
             Assert.Equal("/Help.aspx", b.Post("softButtonB").Url);
+            var config = Path.Combine(SiteFixture.SiteFolder, "LocalInformation.config");
+            var original = File.ReadAllText(config);
+            try
+            {
+                File.WriteAllText(config, original.Replace("~Help.aspx", @"S:\docs\rates.doc").Replace("Web lookup", "Document lookup"));
+                b = new Browser().Get("ShowConfigurationValues.aspx?clearCache=yes").Get("LIS.aspx");
+                // Redirected to the document's file: address, which the test's client does not follow.
+                Assert.Contains("Only 'http' and 'https'", Assert.Throws<AggregateException>(() => b.Post("softButtonB")).InnerException.Message);
+                var log = Path.Combine(SiteFixture.SiteFolder, "LogDirectory", DateTime.Now.ToString("yyyy-MM") + ".csv");
+                Assert.EndsWith(@",SD,S:\docs\rates.doc,,intranet,Anonymous,None", File.ReadAllLines(log).Last());
+            }
+            finally
+            {
+                File.WriteAllText(config, original);
+                new Browser().Get("ShowConfigurationValues.aspx?clearCache=yes");
+            }
         }
 
         [Fact]
@@ -129,6 +146,8 @@ namespace ALNEVO.Tests
             Assert.Contains("The password does not meet the rules above", admin.Text);
             Assert.Equal("/LIS.aspx", admin.Post("btnUpdate", "txtPassword", "Secret-2", "txtPassword2", "Secret-2").Url);
             Assert.Equal("ADMIN|Secret-2", SiteFixture.Sql("SELECT * FROM LIUser;"));
+            Assert.Contains("Add an item", new Browser().LogIn("admin", "Secret-2").Text);
+            Assert.Contains("The user id or password is not correct", new Browser().LogIn("admin", "Secret-1").Text);
         }
 
         [Fact]
@@ -213,6 +232,9 @@ namespace ALNEVO.Tests
             Assert.Contains("Caption What's new Help", text);
             Assert.Contains("Action indexLookup webLookup", text);
             Assert.Contains("Stop list a an and for in of on the to", text);
+            admin.Get("EditUser.aspx?oper=add&type=w&UserId=jo&Password=Pass-word1");
+            Assert.Equal("/ValidateUser.aspx?return=ShowConfigurationValues.aspx", new Browser().Get("ShowConfigurationValues.aspx").Url);
+            Assert.Contains("Bureau name: Local", new Browser().LogIn("jo", "Pass-word1", "ShowConfigurationValues.aspx").Text);
         }
 
         [Fact]
@@ -269,10 +291,14 @@ namespace ALNEVO.Tests
         }
 
         [Fact]
-        public void MarkupTypedIntoAFormShowsTheErrorPage()
+        public void MarkupTamperedViewStateAndTooLargeUploadsShowTheirErrorPages()
         {
             var b = new Browser().Get("LIS.aspx").Post("searchButton", "search", "<b>tax</b>");
             Assert.Equal("/InternalError.aspx?id=dodgyCharacters", b.Url);
+            var state = Convert.FromBase64String(Regex.Match(b.Get("LIS.aspx").Html, "id=\"__VIEWSTATE\" value=\"([^\"]*)").Groups[1].Value);
+            state[state.Length - 3] ^= 0x55;
+            Assert.Contains("The page had expired", b.Post("searchButton", "__VIEWSTATE", Convert.ToBase64String(state), "search", "tax").Text);
+            Assert.Contains("The file sent is larger than allowed", b.Get("LIS.aspx").Post("searchButton", Tuple.Create("f", "big.bin", new byte[5000000])).Text);
         }
     }
 }

@@ -969,6 +969,11 @@ namespace DataAccess
                         cmd.CommandText = string.Format("INSERT INTO {0} ([UserId], [Password]) VALUES(?, ?);", tableName);
                         cmd.Parameters.Add("UserId", OleDbType.VarChar).Value = user.UserId;
                         cmd.Parameters.Add("Password", OleDbType.VarChar).Value = user.Password;
+                        if (!maintenanceUsers && user.BelongsTo != null && user.BelongsTo.GroupId != "<ignore>")
+                        {
+                            cmd.CommandText = string.Format("INSERT INTO {0} ([UserId], [Password], GroupId) VALUES(?, ?, ?);", tableName);
+                            cmd.Parameters.Add("GroupId", OleDbType.VarChar).Value = user.BelongsTo.GroupId;
+                        }
                         cmd.ExecuteNonQuery();
 
                         isChanged = true;

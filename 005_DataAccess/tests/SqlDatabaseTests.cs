@@ -152,6 +152,9 @@ namespace DataAccess.Tests
             SqlDatabase.ChangePassword("ann", "Better3", config);
             Assert.True(SqlDatabase.IsIdPasswordValid("ANN", "Better3", config));
             Assert.Equal("WARD", SqlDatabase.GetGroupForUser("bob", config).GroupId);
+            // A web user sent by the host is stored with its group at once.
+            SqlDatabase.UpdateLisUsers(new List<LisUser> { new LisUser { UserId = "BOB", Password = "Pass2", BelongsTo = ward }, new LisUser { UserId = "CAL", Password = "Pass3", BelongsTo = ward } }, config, false);
+            Assert.Equal("WARD", SqlDatabase.GetGroupForUser("cal", config).GroupId);
             Assert.Empty(SqlDatabase.GetSearchResults(Search("F", "clinic"), new AccessToken { Group = ward }, config));
             Assert.Equal("You cannot delete a group if it has users attached to it.", SqlDatabase.DeleteGroup("WARD", config));
         }

@@ -107,6 +107,7 @@ namespace Logic
                 SqlDatabase.ChangePassword(userId, password, config);
             else
                 AccessDatabase.ChangePassword(userId, password, config);
+            ConfigLogic.GetConfigurationValues(true);
         }
 
         public static List<LisUser> GetUserList(bool getMaintenanceUsers, ConfigurationValues config)

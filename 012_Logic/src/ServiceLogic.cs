@@ -204,7 +204,7 @@ namespace Logic {
         while (entry.ItemText.ToLower().Contains("http://solnetix")) {
           var thisUrl = string.Empty;
           var locateHttp = entry.ItemText.ToLower().IndexOf("http://solnetix");
-          for (var i = locateHttp; i < entry.ItemText.Length - 1; i++) {
+          for (var i = locateHttp; i < entry.ItemText.Length; i++) {
             var thisChar = entry.ItemText.Substring(i, 1);
             if (thisChar == "\'" || thisChar == "\"" || thisChar == "<") {
               break;
