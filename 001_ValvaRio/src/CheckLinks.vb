@@ -495,9 +495,9 @@ Public Class CheckLinks
                             ' Get a string containing all the HTML HREF items in the 
                             internalCheckString = checkLinkOutput(kk).ItemText
                             ' The text is scanned one character at a time, and the match ignores
-                            ' case because of ToLower. Item text shorter than 17 characters runs
-                            ' no iterations, so that entry can never report a failure.
-                            For jj = 0 To internalCheckString.Length - 17
+                            ' case because of ToLower. The scan goes on while a link with a one-character
+                            ' id still fits, so item text shorter than 16 characters runs no iterations.
+                            For jj = 0 To internalCheckString.Length - 16
                                 If internalCheckString.Substring(jj).ToLower.StartsWith("http://solnetix") AndAlso (internalCheckString.Substring(jj + 15, 1) <> "?") Then
                                     ' Found an intenal link and it is not a search
                                     internalId = ""

@@ -130,7 +130,7 @@ Partial Public Class Main
         Dim OneIndexEntry As IndexEntry
         For jj = 0 To txtItemText.SelectedText.Length - 1
             mychar = txtItemText.SelectedText.Substring(jj, 1).ToLower
-            ' Unlike single-word indexing, digits are kept here and no stop-list, prefix or length
+            ' As in single-word indexing, digits are kept; unlike it, no stop-list, prefix or length
             ' check is applied.
             If ((mychar >= "a") And (mychar <= "z")) Or _
                         ((mychar >= "0") And (mychar <= "9")) Then

@@ -33,7 +33,7 @@ Public Class ToolsTests
                 Sub()
                     Dim dir As String = OpenCopy()
                     File.WriteAllText(Path.Combine(dir, "leaflet.txt"), "")
-                    Dim entry As New LIEntry With {.Title = "Bus passes", .Text = "See 'http://solnetix1' and 'http://solnetix99'."}
+                    Dim entry As New LIEntry With {.Title = "Bus passes", .Text = "See 'http://solnetix1' and 'http://solnetix99', or http://solnetix5"}
                     entry.WebLinks.Add(New WebLink With {.Address = site & "ok", .AddressDescription = "Works"})
                     entry.WebLinks.Add(New WebLink With {.Address = site & "gone", .AddressDescription = "Broken"})
                     entry.WebLinks.Add(New WebLink With {.Address = "SOLNETIX1", .AddressDescription = "Itself"})
@@ -46,13 +46,14 @@ Public Class ToolsTests
                         Click(check, "btnStart")
                         Assert.Equal("Web links failed: 1", TextOf(check, "labWebFailed"))
                         Assert.Equal("Document links failed: 1", TextOf(check, "labDocumentFailed"))
-                        Assert.Equal("Internal links failed: 1", TextOf(check, "labInternalFailed"))
+                        Assert.Equal("Internal links failed: 2", TextOf(check, "labInternalFailed"))
                     End Using
                     Dim report As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "LinkProblems.txt")
                     Dim problems As String = File.ReadAllText(report)
                     Assert.Contains(site & "gone failed", problems)
                     Assert.Contains("gone.pdf does not exist", problems)
                     Assert.Contains("Item 99 does not exist", problems)
+                    Assert.Contains("Item 5 does not exist", problems)
                     Assert.DoesNotContain(site & "ok", problems)
                     Assert.DoesNotContain("leaflet.txt", problems)
                     Assert.DoesNotContain("SOLNETIX1", problems)

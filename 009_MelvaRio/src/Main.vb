@@ -99,7 +99,7 @@ Public Class Main
             Return
         End If
 
-        If DirectoryToUse.EndsWith("\\") Then DirectoryToUse = DirectoryToUse.Substring(0, DirectoryToUse.Length - 1)
+        If DirectoryToUse.EndsWith("\") Then DirectoryToUse = DirectoryToUse.Substring(0, DirectoryToUse.Length - 1)
 
         ' Automatic location needs the database file to carry the fixed name LocalInformation.mdb.
         If Not File.Exists(Path.Combine(DirectoryToUse, "LocalInformation.mdb")) Then

@@ -63,6 +63,22 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub StartedBesideItsSettingsItFindsTheirDatabase()
+        Dim dir As String = MakeSharedFolder()
+        File.WriteAllText(Path.Combine(dir, "systemObjects", "LocalInformation.xml"), "<LocalInformation><databaseDirectory>" & dir & "\</databaseDirectory></LocalInformation>")
+        Child.Run(Path.Combine(dir, "systemObjects"), "MelvaRio.Tests.exe", "", NameOf(StartSteps))
+    End Sub
+
+    Public Shared Sub StartSteps()
+        Using answers As New Dialogs()
+            Dim form As New MelvaRio.Main
+            form.Show()
+            Assert.Equal("1", Dialogs.Find(Of TextBox)(form, "txtVersion").Text)
+            Assert.Equal("", answers.AllText)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AFolderWithoutSystemObjectsIsRefused()
         Dim dir As String = MakeSharedFolder()
         Directory.Delete(Path.Combine(dir, "systemObjects"), True)

@@ -291,7 +291,10 @@ Public Class Main
         End If
 
         ' Things look OK, continue installing the local information system.
+        Dim boolVersionFilePresent As Boolean
         Dim strAppStartupPath As String = Application.StartupPath
+        Dim strVersionFileName As String = ""
+        Dim fiVersion As System.IO.FileInfo
 
         ' Get the directory from the database location - This will be our target installation directory
         Dim fiDatabase As New System.IO.FileInfo(Me.txtNewLocation.Text)
@@ -520,6 +523,24 @@ Public Class Main
 
         ' OK, database is updated / (un)installed, now copy over our new system stuff
 
+        ' Find the version file name in the installation kit and see whether the target
+        ' already has a file of that name
+        Dim diDataDirectoryFiles As New DirectoryInfo(System.IO.Path.Combine(strAppStartupPath, "dataDirectory"))
+        ' The first file whose name starts with VERSION, in any case, wins. GetFiles gives no
+        ' guaranteed order, so the kit should hold only one such file.
+        For Each fiVersion In diDataDirectoryFiles.GetFiles
+            If fiVersion.Name.ToUpper.StartsWith("VERSION") Then
+                strVersionFileName = fiVersion.Name
+                Exit For
+            End If
+        Next
+        ' This must be worked out before the CreateAndCopy call below. That call, with the
+        ' "Version" prefix, deletes every target file whose name starts with Version and copies
+        ' only the kit's version files, so afterwards the old file can no longer be detected. The
+        ' empty-name test skips the lookup when the kit holds no version file. Because
+        ' AllowNoFiles is False there, a kit without a version file fails the install.
+        boolVersionFilePresent = strVersionFileName <> "" AndAlso System.IO.File.Exists(System.IO.Path.Combine(strTargetInstallationDirectory, strVersionFileName))
+
         ' Copy the version file to the target (from the source installation kit), remove any
         ' existing version file and then clear the read-only flags on the target directory files
         If Not CreateAndCopy(strTargetInstallationDirectory, System.IO.Path.Combine(strAppStartupPath, "dataDirectory"), "Version", "", False) Then
@@ -531,6 +552,11 @@ Public Class Main
             Me.btnInstall.Enabled = True
             Me.Cursor = Cursors.Default
             Exit Sub
+        End If
+        ' If we have an existing version file (i.e. an old version file), rename it
+        ' to ensure we keep it for posterity
+        If boolVersionFilePresent Then
+            Rename(System.IO.Path.Combine(strTargetInstallationDirectory, strVersionFileName), System.IO.Path.Combine(strTargetInstallationDirectory, strVersionFileName & "a"))
         End If
 
         ' Copy over the install directory from the source to the target

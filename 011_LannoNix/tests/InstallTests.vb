@@ -88,6 +88,8 @@ Public Class InstallTests
         Assert.Equal(Srv("systemLogs"), Node(settings, "logDirectory"))
         Assert.Equal("Test Bureau", Node(settings, "BureauName"))
         Assert.Equal(Srv() & "\", Node(Path.Combine(Srv("systemObjects"), "LIMaintenance.xml"), "databaseDirectory"))
+        Assert.Equal("theandof", Node(Path.Combine(Srv("systemObjects"), "LIMaintenance.xml"), "stopList"))
+        Assert.Equal("5", Node(Path.Combine(Srv("systemObjects"), "LIMaintenance.xml"), "engineType"))
     End Sub
 
     <Fact>
@@ -103,7 +105,7 @@ Public Class InstallTests
     End Sub
 
     <Fact>
-    Public Sub KeepingADatabaseKeepsItsEntriesAndTheVersionMarkerName()
+    Public Sub KeepingADatabaseKeepsItsEntriesAndRenamesTheSameVersionMarker()
         RunInKit(NameOf(KeepSteps))
     End Sub
 
@@ -112,7 +114,8 @@ Public Class InstallTests
         File.WriteAllText(Srv("Version.3.0"), "")
         Assert.Contains("completed successfully", Install("rbKeepDatabase", Srv("LocalInformation.mdb")))
         Assert.Equal("Kept item;", Titles(Srv("LocalInformation.mdb")))
-        Assert.Equal({"Version.3.0"}, Directory.GetFiles(Srv(), "Version*").Select(AddressOf Path.GetFileName))
+        ' A new marker name, so that installed PCs take the new settings.
+        Assert.Equal({"Version.3.0a"}, Directory.GetFiles(Srv(), "Version*").Select(AddressOf Path.GetFileName))
     End Sub
 
     ''' <summary>A version 2 installation: an old-shape database (Popular; RequiresPTags when given) and its settings.</summary>
