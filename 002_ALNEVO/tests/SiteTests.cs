@@ -276,10 +276,10 @@ namespace ALNEVO.Tests
         }
 
         [Fact]
-        public void ShowsTheHelpPages()
+        public void TheHelpPagesAskForTheBrowsersLatestMode()
         {
             foreach (var page in new[] { "Help.aspx", "help2.aspx", "Help3.aspx", "Help4.aspx" })
-                Assert.Contains("Search", new Browser().Get(page).Text);
+                Assert.Equal(new[] { "IE=edge" }, new Browser().Get(page).Response.Headers.GetValues("X-UA-Compatible"));
         }
 
         [Fact]

@@ -42,4 +42,18 @@ Public Module Child
             Return output
         End Using
     End Function
+
+    ''' <summary>Fixture data straight through SQLite, values as parameters.</summary>
+    Public Sub Sql(database As String, text As String, ParamArray values() As Object)
+        Using connection As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & database)
+            connection.Open()
+            Using command As Mono.Data.Sqlite.SqliteCommand = connection.CreateCommand()
+                command.CommandText = text
+                For Each value As Object In values
+                    command.Parameters.Add(New Mono.Data.Sqlite.SqliteParameter With {.Value = value})
+                Next
+                command.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
 End Module

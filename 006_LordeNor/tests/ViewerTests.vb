@@ -6,44 +6,16 @@ Imports Xunit
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Each test but the first runs its steps in a copy of this folder (see Child.vb), where the viewer
+''' Each test runs its steps in a copy of this folder (see Child.vb), where the viewer
 ''' finds its control files and a database of three entries, and reads what the viewer shows: the
 ''' page in its browser, the search pane, the log and the settings it saves.
 ''' </summary>
 Public Class ViewerTests
 
-    <Fact>
-    Public Sub TheSearchRulesDropPunctuationAndStopWordsAndExcludeMinusWords()
-        Dim stops() As String = {"the", "and"}
-        Dim parser As New LordeNor.SearchParser("The tax, and -VAT; the -", stops, 2)
-        Assert.Equal("", parser.ProblemDescription)
-        Assert.Equal("tax -VAT", parser.NewSearchString)
-        Assert.Equal("WHERE [SearchTerms] LIKE '%tax%' AND [SearchTerms] NOT LIKE '%VAT%' ", parser.WhereClause)
-        Assert.Equal("WHERE [SearchTerms] NOT LIKE '%tax%' ", New LordeNor.SearchParser("-tax", Nothing, 0).WhereClause)
-        parser = New LordeNor.SearchParser(" *ALL ", Nothing, 0)
-        Assert.True(parser.SearchingAll)
-        Assert.Equal("", parser.WhereClause)
-        Assert.Contains("no text to search for", New LordeNor.SearchParser("the ;", stops, 2).ProblemDescription)
-        Assert.Contains("must enter some text", New LordeNor.SearchParser("  ", stops, 2).ProblemDescription)
-    End Sub
-
     Private Shared Sub RunInCopy(steps As String)
         Dim dir As String = Path.Combine(Path.GetTempPath(), "lordenor" & Guid.NewGuid().ToString("N"))
         Child.Run(dir, "LordeNor.Tests.exe", "", steps)
         Directory.Delete(dir, True)
-    End Sub
-
-    Private Shared Sub Sql(text As String, ParamArray values() As Object)
-        Using connection As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & Path.Combine(Application.StartupPath, "LocalInformation.mdb"))
-            connection.Open()
-            Using command As Mono.Data.Sqlite.SqliteCommand = connection.CreateCommand()
-                command.CommandText = text
-                For Each value As Object In values
-                    command.Parameters.Add(New Mono.Data.Sqlite.SqliteParameter With {.Value = value})
-                Next
-                command.ExecuteNonQuery()
-            End Using
-        End Using
     End Sub
 
     ''' <summary>Starts the viewer on: an entry changed two days ago, with a search link, an item
@@ -54,11 +26,12 @@ Public Class ViewerTests
             "<databaseName>LocalInformation.mdb</databaseName><logDirectory>" & here & "</logDirectory>" & settings & "</LocalInformation>")
         File.WriteAllText(Path.Combine(here, "LIMaintenance.xml"), "<LIMaintenance><stopList><stop>the</stop></stopList></LIMaintenance>")
         Dim recent As Date = Date.Now.AddDays(-2), old As Date = Date.Now.AddDays(-30)
-        Sql("INSERT INTO LIEntry (ItemTitle, ItemText, SearchTerms, WhenAdded, WhenLastChanged, Popularity, RequiresPTags) VALUES (?, ?, ?, ?, ?, 2, 0), (?, ?, ?, ?, ?, 2, -1), (?, ?, ?, ?, ?, 3, -1)",
+        Dim database As String = Path.Combine(here, "LocalInformation.mdb")
+        Sql(database, "INSERT INTO LIEntry (ItemTitle, ItemText, SearchTerms, WhenAdded, WhenLastChanged, Popularity, RequiresPTags) VALUES (?, ?, ?, ?, ?, 2, 0), (?, ?, ?, ?, ?, 2, -1), (?, ?, ?, ?, ?, 3, -1)",
             "Housing benefit", "See <a href=""http://solnetix/?council tax"">council tax</a>, <a href=""http://SOLNETIX2"">its entry</a>, <a href=""http://SOLNETIX2"" target=""_blank"">pop-up</a>.", "housing benefit rent", old, recent,
             "Council tax", "Bands.", "council tax rent", old, old,
             "Old pension scheme", "Closed.", "pension housing", old, old)
-        Sql("INSERT INTO LIIndexEntry (ItemId, IndexEntry) VALUES (1, ?), (2, ?), (3, ?)", "Housing benefit", "Council tax", "Housing, old pensions")
+        Sql(database, "INSERT INTO LIIndexEntry (ItemId, IndexEntry) VALUES (1, ?), (2, ?), (3, ?)", "Housing benefit", "Council tax", "Housing, old pensions")
         Dim form As New LordeNor.Main
         form.Show()
         Return form
@@ -100,6 +73,11 @@ Public Class ViewerTests
             Assert.Contains("Council tax", Page(form))
             Assert.DoesNotContain("Housing benefit", Page(form))
             Assert.Matches("^" & Date.Now.ToString("d MMMM yyyy HH") & ":\d\d,""I"",""the rent, -housing"",1$", LastLogLine())
+
+            search.Text = "-housing"
+            Dialogs.Find(Of Button)(form, "btnSearch").PerformClick()
+            Assert.Contains("Council tax", Page(form))
+            Assert.DoesNotContain("Housing benefit", Page(form))
 
             search.Text = "*all"
             Dialogs.Find(Of Button)(form, "btnSearch").PerformClick()

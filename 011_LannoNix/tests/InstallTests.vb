@@ -35,20 +35,6 @@ Public Class InstallTests
         End Using
     End Function
 
-    ''' <summary>Fixture data straight through SQLite, values as parameters.</summary>
-    Private Shared Sub Sql(database As String, text As String, ParamArray values() As Object)
-        Using connection As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & database)
-            connection.Open()
-            Using command As Mono.Data.Sqlite.SqliteCommand = connection.CreateCommand()
-                command.CommandText = text
-                For Each value As Object In values
-                    command.Parameters.Add(New Mono.Data.Sqlite.SqliteParameter With {.Value = value})
-                Next
-                command.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
-
     ''' <summary>A copy of the kit's blank database holding one entry.</summary>
     Private Shared Sub DatabaseWithEntry(database As String, title As String)
         File.Copy(Path.Combine(Application.StartupPath, "dataDirectory", "LocalInformation.mdb"), database)
