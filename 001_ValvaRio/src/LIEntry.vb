@@ -837,20 +837,21 @@ NextOuterLoop:
             HighPopularity = mHighPopularity
         End Get
         Set(ByVal Value As Boolean)
-            mHighPopularity = Value
-            RaiseEvent HighPopularityChanged(Me, New System.EventArgs)
-            If Not mHasChanged Then
-                mHasChanged = True
-                RaiseEvent HasChangedChanged(Me, New System.EventArgs)
-            End If
-            ' Setting one popularity flag True clears the other two, which keeps at most one set.
-            ' Setting a flag False leaves the others alone, so all three can end up False. Unlike
-            ' the text setters, these raise their events even when the value is unchanged.
-            If mHighPopularity Then
-                mNormalPopularity = False
-                RaiseEvent NormalPopularityChanged(Me, New System.EventArgs)
-                mObscurePopularity = False
-                RaiseEvent ObscurePopularityChanged(Me, New System.EventArgs)
+            If (mHighPopularity <> Value) Then
+                mHighPopularity = Value
+                RaiseEvent HighPopularityChanged(Me, New System.EventArgs)
+                If Not mHasChanged Then
+                    mHasChanged = True
+                    RaiseEvent HasChangedChanged(Me, New System.EventArgs)
+                End If
+                ' Setting one popularity flag True clears the other two, which keeps at most one set.
+                ' Setting a flag False leaves the others alone, so all three can end up False.
+                If mHighPopularity Then
+                    mNormalPopularity = False
+                    RaiseEvent NormalPopularityChanged(Me, New System.EventArgs)
+                    mObscurePopularity = False
+                    RaiseEvent ObscurePopularityChanged(Me, New System.EventArgs)
+                End If
             End If
         End Set
     End Property
@@ -860,17 +861,19 @@ NextOuterLoop:
             NormalPopularity = mNormalPopularity
         End Get
         Set(ByVal Value As Boolean)
-            mNormalPopularity = Value
-            RaiseEvent NormalPopularityChanged(Me, New System.EventArgs)
-            If Not mHasChanged Then
-                mHasChanged = True
-                RaiseEvent HasChangedChanged(Me, New System.EventArgs)
-            End If
-            If mNormalPopularity Then
-                mHighPopularity = False
-                RaiseEvent HighPopularityChanged(Me, New System.EventArgs)
-                mObscurePopularity = False
-                RaiseEvent ObscurePopularityChanged(Me, New System.EventArgs)
+            If (mNormalPopularity <> Value) Then
+                mNormalPopularity = Value
+                RaiseEvent NormalPopularityChanged(Me, New System.EventArgs)
+                If Not mHasChanged Then
+                    mHasChanged = True
+                    RaiseEvent HasChangedChanged(Me, New System.EventArgs)
+                End If
+                If mNormalPopularity Then
+                    mHighPopularity = False
+                    RaiseEvent HighPopularityChanged(Me, New System.EventArgs)
+                    mObscurePopularity = False
+                    RaiseEvent ObscurePopularityChanged(Me, New System.EventArgs)
+                End If
             End If
         End Set
     End Property
@@ -880,17 +883,19 @@ NextOuterLoop:
             ObscurePopularity = mObscurePopularity
         End Get
         Set(ByVal Value As Boolean)
-            mObscurePopularity = Value
-            RaiseEvent ObscurePopularityChanged(Me, New System.EventArgs)
-            If Not mHasChanged Then
-                mHasChanged = True
-                RaiseEvent HasChangedChanged(Me, New System.EventArgs)
-            End If
-            If mObscurePopularity Then
-                mHighPopularity = False
-                RaiseEvent HighPopularityChanged(Me, New System.EventArgs)
-                mNormalPopularity = False
-                RaiseEvent NormalPopularityChanged(Me, New System.EventArgs)
+            If (mObscurePopularity <> Value) Then
+                mObscurePopularity = Value
+                RaiseEvent ObscurePopularityChanged(Me, New System.EventArgs)
+                If Not mHasChanged Then
+                    mHasChanged = True
+                    RaiseEvent HasChangedChanged(Me, New System.EventArgs)
+                End If
+                If mObscurePopularity Then
+                    mHighPopularity = False
+                    RaiseEvent HighPopularityChanged(Me, New System.EventArgs)
+                    mNormalPopularity = False
+                    RaiseEvent NormalPopularityChanged(Me, New System.EventArgs)
+                End If
             End If
         End Set
     End Property

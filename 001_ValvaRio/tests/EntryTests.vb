@@ -52,7 +52,12 @@ Public Class EntryTests
                 recycling.Save(database, CurrentUser, stopListItems, numberOfStopListItems)
                 Dim library As Integer = AddEntry("Library opening hours", "LIB03")
                 Using answers As New Dialogs(), form As Main = ShowMain()
+                    Click(form, "btnNew")
+                    Click(form, "btnCancel")
                     Assert.Equal("1 of 2 Recycling collections", Search(form, "btnSearch", "o, -hours"))
+                    ' Frames folded while hidden come back folded (Mono keeps no window 0 high).
+                    Application.DoEvents()
+                    Assert.Equal(1, Dialogs.Find(Of Control)(form, "tframeDocLinks").Height)
                     Click(form, "ibNext")
                     Assert.Equal("2 of 2 Bus passes for older people", Shown(form))
                     Click(form, "ibPrev")
@@ -102,6 +107,9 @@ Public Class EntryTests
                 Dim id As Integer = AddEntry("Library hours", "LIB03")
                 Using answers As New Dialogs(DialogResult.Yes), form As Main = ShowMain()
                     Search(form, "btnDBId", id.ToString)
+                    ' Every bound control writes its value back; the same values change nothing.
+                    form.ValidateChildren()
+                    Assert.False(Dialogs.Find(Of Button)(form, "btnCancel").Enabled)
                     Enter(form, "txtItemTitle", "Library opening hours")
                     form.ValidateChildren()
                     Click(form, "btnSave")

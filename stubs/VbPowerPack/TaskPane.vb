@@ -103,8 +103,9 @@ Public Class TaskPane
 End Class
 
 ''' <summary>
-''' A frame of a task pane. Folded, it keeps only its caption (drawn by the pane) and remembers the
-''' height it opens to again; a height set while folded is that remembered height.
+''' A frame of a task pane. Folded, it keeps only its caption (drawn by the pane) and a body one
+''' pixel high (Mono keeps no window 0 high, so one folded to 0 opens again over the frame below),
+''' and remembers the height it opens to again; a height set while folded is that remembered height.
 ''' </summary>
 Public Class TaskFrame
     Inherits Panel
@@ -146,7 +147,7 @@ Public Class TaskFrame
             Else
                 expandedHeight = Height
                 mIsExpanded = False
-                MyBase.SetBoundsCore(Left, Top, Width, 0, BoundsSpecified.Height)
+                MyBase.SetBoundsCore(Left, Top, Width, 1, BoundsSpecified.Height)
             End If
             If Parent IsNot Nothing Then Parent.PerformLayout()
         End Set
@@ -155,7 +156,7 @@ Public Class TaskFrame
     Protected Overrides Sub SetBoundsCore(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer, ByVal specified As BoundsSpecified)
         If Not mIsExpanded Then
             If (specified And BoundsSpecified.Height) <> 0 Then expandedHeight = height
-            height = 0
+            height = 1
         End If
         MyBase.SetBoundsCore(x, y, width, height, specified)
     End Sub
