@@ -36,9 +36,8 @@ Public Class DatabaseLocation
             End If
         End With
 
-        ' The designer gives this button a Cancel result, which would close the dialog; resetting
-        ' it to None keeps the form open after browsing.
-        DialogResult = DialogResult.None
+        ' The designer gives this button no dialog result, so the form stays open after browsing;
+        ' under Mono a result on it would start closing the dialog before this handler ran.
 
     End Sub
 

@@ -138,6 +138,10 @@ Partial Public Class Main
 
         End If
 
+        ' The Cancel result is set here rather than on the button, so the grid closes after saving:
+        ' under Mono a button's result closes the form, asking to abandon the changes, before this runs.
+        Me.DialogResult = DialogResult.Cancel
+
     End Sub
 
     Private Sub Main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing

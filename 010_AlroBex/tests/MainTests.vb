@@ -13,7 +13,11 @@ Public Class MainTests
             form.maintenanceUser = maintenanceUser
             form.Show()
             change(_Module.database.DataSet.Tables("LIUser"))
+            ' Save has no result of its own, which under Mono would close the grid (shown modally),
+            ' asking to abandon the changes, before saving; it gives the Cancel result once saved.
+            Assert.Equal(DialogResult.None, Dialogs.Find(Of Button)(form, "btnSave").DialogResult)
             Dialogs.Find(Of Button)(form, "btnSave").PerformClick()
+            Assert.Equal(If(dialogsAnswered.AllText.Contains("have been saved"), DialogResult.Cancel, DialogResult.None), form.DialogResult)
             form.Close()
             Return dialogsAnswered.AllText
         End Using

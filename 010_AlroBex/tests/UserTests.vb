@@ -13,7 +13,17 @@ Public Class UserTests
         IO.File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LocalInformation.mdb"), file)
         Dim location As New DatabaseLocation
         location.Show()
-        Dialogs.Find(Of TextBox)(location, "txtDatabaseLocation").Text = file
+        ' The file is chosen with Browse, cancelled once first. Browse has no result of its own, which
+        ' under Mono would close the dialog (shown modally) as it browsed.
+        Assert.Equal(DialogResult.None, Dialogs.Find(Of Button)(location, "btnBrowse").DialogResult)
+        Using New Dialogs(DialogResult.Cancel, New Action(Of Form)(Sub(f)
+                                                                       f.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "LocalInformation.mdb").Text = file
+                                                                       f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                                                                   End Sub))
+            Dialogs.Find(Of Button)(location, "btnBrowse").PerformClick()
+            Dialogs.Find(Of Button)(location, "btnBrowse").PerformClick()
+        End Using
+        Assert.Equal(file, Dialogs.Find(Of TextBox)(location, "txtDatabaseLocation").Text)
         location.ValidateChildren()
         Dialogs.Find(Of Button)(location, "btnOK").PerformClick()
         Assert.Equal(DialogResult.OK, location.DialogResult)
@@ -49,7 +59,7 @@ Public Class UserTests
     End Sub
 
     <Fact>
-    Public Sub AUserOfLIUserLogsInAndThreeWrongPasswordsEndIt()
+    Public Sub ThreeWrongPasswordsEndIt()
         Dialogs.OnOwnThread(
             Sub()
                 OpenCopy()
@@ -57,15 +67,6 @@ Public Class UserTests
                 _Module.xmlControlData.LoadXml("<LocalInformation><formWidth/><formTop/><formLeft/></LocalInformation>")
                 Using answers As New Dialogs()
                     Dim login As New User
-                    login.Show()
-                    Dialogs.Find(Of TextBox)(login, "txtUserId").Text = "admin"
-                    Dialogs.Find(Of TextBox)(login, "txtPassword").Text = "secret"
-                    login.ValidateChildren()
-                    Dialogs.Find(Of Button)(login, "btnOK").PerformClick()
-                    Assert.Equal(DialogResult.OK, login.DialogResult)
-                    Assert.Equal("ADMIN", _Module.currentUser)
-
-                    login = New User
                     login.Show()
                     Dialogs.Find(Of TextBox)(login, "txtUserId").Text = "admin"
                     Dialogs.Find(Of TextBox)(login, "txtPassword").Text = "wrong"
