@@ -13,17 +13,7 @@ Public Class UserTests
         IO.File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LocalInformation.mdb"), file)
         Dim location As New DatabaseLocation
         location.Show()
-        ' The file is chosen with Browse, cancelled once first. Browse has no result of its own, which
-        ' under Mono would close the dialog (shown modally) as it browsed.
-        Assert.Equal(DialogResult.None, Dialogs.Find(Of Button)(location, "btnBrowse").DialogResult)
-        Using New Dialogs(DialogResult.Cancel, New Action(Of Form)(Sub(f)
-                                                                       f.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "LocalInformation.mdb").Text = file
-                                                                       f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
-                                                                   End Sub))
-            Dialogs.Find(Of Button)(location, "btnBrowse").PerformClick()
-            Dialogs.Find(Of Button)(location, "btnBrowse").PerformClick()
-        End Using
-        Assert.Equal(file, Dialogs.Find(Of TextBox)(location, "txtDatabaseLocation").Text)
+        Dialogs.Find(Of TextBox)(location, "txtDatabaseLocation").Text = file
         location.ValidateChildren()
         Dialogs.Find(Of Button)(location, "btnOK").PerformClick()
         Assert.Equal(DialogResult.OK, location.DialogResult)
@@ -42,12 +32,22 @@ Public Class UserTests
     End Function
 
     <Fact>
-    Public Sub ChoosingAMissingFileIsRefused()
+    Public Sub BrowsingKeepsTheDialogOpenAndAMissingFileIsRefused()
+        Dim blank As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LocalInformation.mdb")
         Dialogs.OnOwnThread(
             Sub()
-                Using answers As New Dialogs()
+                ' The file dialog is cancelled once, then given a file. Browse has no result of its own,
+                ' which under Mono would close the dialog (shown modally) as it browsed.
+                Using answers As New Dialogs(DialogResult.Cancel, New Action(Of Form)(Sub(f)
+                                                                                         f.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "LocalInformation.mdb").Text = blank
+                                                                                         f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+                                                                                     End Sub))
                     Dim location As New DatabaseLocation
                     location.Show()
+                    Assert.Equal(DialogResult.None, Dialogs.Find(Of Button)(location, "btnBrowse").DialogResult)
+                    Dialogs.Find(Of Button)(location, "btnBrowse").PerformClick()
+                    Dialogs.Find(Of Button)(location, "btnBrowse").PerformClick()
+                    Assert.Equal(blank, Dialogs.Find(Of TextBox)(location, "txtDatabaseLocation").Text)
                     Dialogs.Find(Of TextBox)(location, "txtDatabaseLocation").Text = Path.Combine(Path.GetTempPath(), "nowhere", "LocalInformation.mdb")
                     location.ValidateChildren()
                     Dialogs.Find(Of Button)(location, "btnOK").PerformClick()
