@@ -599,7 +599,8 @@ namespace SynchLIData.LIS {
         
         public string ModifiedBy;
         
-        public System.DateTime ReviewDate;
+        [System.Xml.Serialization.XmlElementAttribute(IsNullable=true)]
+        public System.Nullable<System.DateTime> ReviewDate;
         
         public int ItemPopularity;
         

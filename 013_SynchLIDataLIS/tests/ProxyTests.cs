@@ -57,16 +57,22 @@ namespace SynchLIData.Tests
             {
                 Assert.True(service.IsDatabaseSynchronisable());
                 Assert.Contains(service.GetBasicItemList(User, Password), i => i.ItemId == 7101 && i.WhenLastChanged == new DateTime(2024, 2, 3, 4, 5, 6));
+                // GetItem: an item without a review date (sent as nil), then with one.
+                var item = service.GetItem(User, Password, 7101);
+                Assert.Equal(("Synch item", "S1", 2, (DateTime?)null), (item.ItemTitle, item.ItemRef, item.ItemPopularity, item.ReviewDate));
+                SiteFixture.Sql("UPDATE LIEntry SET ReviewDate = '2025-03-04 00:00:00' WHERE ItemId = 7101;");
+                Assert.Equal(new DateTime(2025, 3, 4), service.GetItem(User, Password, 7101).ReviewDate);
                 var entry = new LisEntry { ItemId = 7103, ItemTitle = "Added", ItemRef = "", ItemText = "<p>new</p>", SearchTerms = "added", ModifiedBy = "synch",
                     WhenAdded = new DateTime(2024, 5, 6), WhenLastChanged = new DateTime(2024, 5, 6), ItemPopularity = 2, RequiresPTags = true,
                     IndexEntries = new[] { "added" }, Links = new[] { new LisLink { LinkId = 7103, WebLink = true, SequenceNumber = 1, Address = "http://example.invalid/new", AddressDescription = "New" } } };
                 service.AddItem(User, Password, entry);
-                Assert.Equal("7103|Added|added|7103|http://example.invalid/new",
-                    SiteFixture.Sql("SELECT e.ItemId, ItemTitle, IndexEntry, LinkId, Address FROM LIEntry e JOIN LIIndexEntry i ON i.ItemId = e.ItemId JOIN LILink l ON l.ItemId = e.ItemId WHERE e.ItemId = 7103;"));
+                Assert.Equal("7103|Added|added|7103|http://example.invalid/new|1",
+                    SiteFixture.Sql("SELECT e.ItemId, ItemTitle, IndexEntry, LinkId, Address, ReviewDate IS NULL FROM LIEntry e JOIN LIIndexEntry i ON i.ItemId = e.ItemId JOIN LILink l ON l.ItemId = e.ItemId WHERE e.ItemId = 7103;"));
                 entry.ItemTitle = "Changed";
                 entry.WhenLastChanged = new DateTime(2024, 7, 8);
+                entry.ReviewDate = new DateTime(2025, 9, 10);
                 service.UpdateItem(User, Password, entry);
-                Assert.Equal("Changed|2024-07-08 00:00:00", SiteFixture.Sql("SELECT ItemTitle, datetime(WhenLastChanged) FROM LIEntry WHERE ItemId = 7103;"));
+                Assert.Equal("Changed|2024-07-08 00:00:00|2025-09-10 00:00:00", SiteFixture.Sql("SELECT ItemTitle, datetime(WhenLastChanged), datetime(ReviewDate) FROM LIEntry WHERE ItemId = 7103;"));
                 service.DeleteItem(User, Password, 7103);
                 Assert.Equal("0", SiteFixture.Sql("SELECT (SELECT count(*) FROM LIEntry WHERE ItemId = 7103) + (SELECT count(*) FROM LILink WHERE ItemId = 7103);"));
                 // A new web user is stored with its group at once.
