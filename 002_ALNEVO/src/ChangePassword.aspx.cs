@@ -71,8 +71,8 @@ namespace ALNEVO
 				AccessToken currentUser = AccessLogic.GetAccessToken(cv);
 				if (currentUser.AccessLevel == AccessLevel.noaccess || !AccessLogic.IsUserLoggedOn())
 				{
-					currentUser = (AccessToken)ViewState["CurrentUser"];
-					AccessLogic.AllowAccess(currentUser.UserId, currentUser.AccessLevel, currentUser.Group);
+					Response.Redirect("ValidateUser.aspx?return=ChangePassword.aspx");
+					return;
 				}
 			}
 		}
