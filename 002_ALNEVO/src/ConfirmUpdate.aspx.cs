@@ -54,18 +54,18 @@ namespace ALNEVO
 					break;
 				case "delete":
 					pnlDeleted.Visible = true;
-					litDeletedId.Text = id;
+					litDeletedId.Text = HttpUtility.HtmlEncode(id);
 					// if the item has been deleted, these options won't work
 					linkContinue.Visible = false;
 					linkShow.Visible = false;
 					break;
 				case "add":
 					pnlAdded.Visible = true;
-					litAddedId.Text = id;
+					litAddedId.Text = HttpUtility.HtmlEncode(id);
 					break;
 				case "update":
 					pnlChanged.Visible = true;
-					litChangedId.Text = id;
+					litChangedId.Text = HttpUtility.HtmlEncode(id);
 					break;
 			} // switch
 			if (string.IsNullOrEmpty(id))
