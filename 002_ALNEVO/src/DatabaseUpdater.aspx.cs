@@ -110,8 +110,8 @@ namespace ALNEVO
 				AccessToken currentUser = AccessLogic.GetAccessToken(cv);
 				if (currentUser.AccessLevel != AccessLevel.maintenanceuser)
 				{
-					currentUser = (AccessToken)ViewState["CurrentUser"];
-					AccessLogic.AllowAccess(currentUser.UserId, currentUser.AccessLevel, currentUser.Group);
+					Response.Redirect("ValidateUser.aspx?return=DatabaseUpdater.aspx");
+					return;
 				}
 			}
 		}
