@@ -106,7 +106,7 @@ namespace ALNEVO
 
             foreach (string theLink in allTheLinks)
             {
-                string[] component = theLink.Split(new string[] { "||" }, StringSplitOptions.RemoveEmptyEntries);
+                string[] component = theLink.Split(new string[] { "||" }, StringSplitOptions.None);
 
                 if (first)
                 {
@@ -143,7 +143,7 @@ namespace ALNEVO
 
             foreach (string theLink in allTheLinks)
             {
-                string[] component = theLink.Split(new string[] { "||" }, StringSplitOptions.RemoveEmptyEntries);
+                string[] component = theLink.Split(new string[] { "||" }, StringSplitOptions.None);
 
                 if (first)
                 {
