@@ -56,7 +56,7 @@ namespace ALNEVO
 					pageUsers.Add(users[i]);
 			}
 
-			int pageCount = users.Count / 20 + 1;
+			int pageCount = Math.Max(1, (users.Count + rows - 1) / rows);
 
 			using (XmlWriter writer = new XmlTextWriter(Response.OutputStream, Encoding.UTF8))
 			{
