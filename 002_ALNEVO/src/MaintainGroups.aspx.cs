@@ -60,7 +60,7 @@ namespace ALNEVO
 			else
 			{
 				foreach (LisUser user in users)
-					sb.Append(user.UserId + "<br/>");
+					sb.Append(Server.HtmlEncode(user.UserId) + "<br/>");
 			}
 
 			sb.Append("</p><p><strong>Cannot see these entries...</strong></p><p>");
@@ -72,7 +72,7 @@ namespace ALNEVO
 			else
 			{
 				foreach (LisEntry entry in entries)
-					sb.Append(entry.ItemTitle + " Id: <a href=\"Lis.aspx?id=" + entry.ItemId.ToString() + "\" target=\"_blank\">"
+					sb.Append(Server.HtmlEncode(entry.ItemTitle) + " Id: <a href=\"Lis.aspx?id=" + entry.ItemId.ToString() + "\" target=\"_blank\">"
 						+ entry.ItemId.ToString() + "</a><br/>");
 			}
 			sb.Append("</p>");
