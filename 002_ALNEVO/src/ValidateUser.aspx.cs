@@ -52,7 +52,7 @@ namespace ALNEVO
                     else
                     { AccessLogic.AllowAccess(txtUserId.Text, acLevel, (LisGroup)null); }
 
-                    if (String.IsNullOrEmpty(Request.QueryString["return"]))
+                    if (String.IsNullOrEmpty(Request.QueryString["return"]) || !IsLocalReturn(Request.QueryString["return"]))
                     { Response.Redirect("Lis.aspx"); }
                     else
                     { Response.Redirect(Request.QueryString["return"]); }
@@ -66,6 +66,12 @@ namespace ALNEVO
         {
             AccessLogic.LogOut();
             Response.Redirect("Lis.aspx");
+        }
+
+        private static bool IsLocalReturn(string url)
+        {
+            string path = url.Split('?')[0];
+            return !path.Contains(":") && !path.Contains("\\") && !path.StartsWith("//");
         }
 
     }
