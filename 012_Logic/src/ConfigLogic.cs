@@ -265,9 +265,9 @@ namespace Logic
                 // characters to count.
                 if (bit.Replace(" ", String.Empty).ToLower().StartsWith("datasource=") && bit.Length > 14)
                 {
-                    // Skips the 12 characters of "Data Source=" as written with one space, so
-                    // "Data Source=D:\lis.mdb" yields "D:\lis.mdb".
-                    databaseFile = bit.Substring(12);
+                    // Takes the text after the first '=', so "Data Source=D:\lis.mdb" yields
+                    // "D:\lis.mdb".
+                    databaseFile = bit.Substring(bit.IndexOf('=') + 1).Trim();
                     break;
                 }
             }
@@ -795,35 +795,35 @@ namespace Logic
                 }
             }
 
-            using (FileStream outText = new FileStream(testFileName, FileMode.CreateNew))
+            try
             {
-                try
+                using (FileStream outText = new FileStream(testFileName, FileMode.CreateNew))
                 {
                     using (StreamWriter textWriter = new StreamWriter(outText, Encoding.ASCII))
                     {
                         textWriter.WriteLine("Test message");
                     }
                 }
-                catch (Exception ex)
-                {
-                    return "Unable to create test file: " + testFileName + ". Error is: " + ex.Message;
-                }
+            }
+            catch (Exception ex)
+            {
+                return "Unable to create test file: " + testFileName + ". Error is: " + ex.Message;
             }
 
             // Reopening in Append mode tests appending separately from creating.
-            using (FileStream outText = new FileStream(testFileName, FileMode.Append))
+            try
             {
-                try
+                using (FileStream outText = new FileStream(testFileName, FileMode.Append))
                 {
                     using (StreamWriter textWriter = new StreamWriter(outText, Encoding.ASCII))
                     {
                         textWriter.WriteLine("Test message2");
                     }
                 }
-                catch (Exception ex)
-                {
-                    return "Unable to append data to test file: " + testFileName + ". Error is: " + ex.Message;
-                }
+            }
+            catch (Exception ex)
+            {
+                return "Unable to append data to test file: " + testFileName + ". Error is: " + ex.Message;
             }
 
             try
