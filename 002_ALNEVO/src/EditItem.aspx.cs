@@ -86,8 +86,8 @@ namespace ALNEVO
                 ConfigurationValues config = ConfigLogic.GetConfigurationValues(false);
                 if (AccessLogic.GetAccessToken(config).AccessLevel != AccessLevel.maintenanceuser)
                 {
-                    AccessToken user = (AccessToken)ViewState["CurrentUser"];
-                    AccessLogic.AllowAccess(user.UserId, user.AccessLevel, user.Group);
+                    Response.Redirect("ValidateUser.aspx?return=EditItem.aspx" + Request.Url.Query);
+                    return;
                 }
             }
         }
