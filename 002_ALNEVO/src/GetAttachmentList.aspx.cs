@@ -79,9 +79,9 @@ namespace ALNEVO
 				}
 			}
 
-			// the result is rounded down, so 0-20 items would be page "0"
-			// so we add 1
-			int totalPages = (allItems.Count / 20) + 1;
+			// the result is rounded up to whole pages of the requested size
+			// and is never less than 1
+			int totalPages = Math.Max(1, (allItems.Count + rows - 1) / rows);
 			StringBuilder sb = new StringBuilder();
 			
 			// create the jqGrid XML file
