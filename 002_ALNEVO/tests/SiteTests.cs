@@ -159,9 +159,9 @@ namespace ALNEVO.Tests
             Assert.Equal("Debt advice\nmoney problems", SiteFixture.Sql("SELECT IndexEntry FROM LIIndexEntry ORDER BY IndexEntry;"));
             Assert.Equal(id + "|young", SiteFixture.Sql("SELECT * FROM LIHide;"));
             admin.Get("EditItem.aspx?id=" + id).Post("btnUpdate", "txtTitle", "Debt help", "txtSearchTerms", "loans",
-                "jqGridWebLinksContent", "1||2||www.example.org||Site", "jqGridDocLinksContent", "", "cblHides$0", null);
+                "jqGridWebLinksContent", "1||2||www.example.org||", "jqGridDocLinksContent", "", "cblHides$0", null);
             Assert.Contains("Item " + id + " has been changed.", admin.Text);
-            Assert.Equal("www.example.org", SiteFixture.Sql("SELECT Address FROM LILink;"));
+            Assert.Equal("2|www.example.org|", SiteFixture.Sql("SELECT SequenceNumber, Address, AddressDescription FROM LILink;"));
             Assert.Equal("Debt help\nloans", SiteFixture.Sql("SELECT IndexEntry FROM LIIndexEntry ORDER BY IndexEntry;"));
             Assert.Equal("", SiteFixture.Sql("SELECT * FROM LIHide;"));
             admin.Get("EditItem.aspx?id=" + id).Post("btnDelete");
@@ -196,6 +196,7 @@ namespace ALNEVO.Tests
             admin.Get("EditGroup.aspx?oper=add&GroupId=adult&GroupDescription=Adults");
             admin.Get("GetGroupList.aspx?page=1&rows=20&sord=desc");
             Assert.Matches("row id=\"adult\".*row id=\"young\"", admin.Get("GetGroupList.aspx?page=1&rows=20&sord=asc").Html);
+            Assert.Contains("<total>2</total>", admin.Get("GetGroupList.aspx?page=1&rows=1").Html);
             Assert.Equal("You cannot delete a group if it has users attached to it.", admin.Get("EditGroup.aspx?oper=del&id=young").Html);
             admin.Get("EditUser.aspx?oper=del&type=w&id=jo");
             Assert.Equal("", admin.Get("EditGroup.aspx?oper=del&id=young").Html);
@@ -220,6 +221,11 @@ namespace ALNEVO.Tests
             Assert.Equal("1", SiteFixture.Sql("SELECT COUNT(*) FROM pragma_table_info('LIEntry') WHERE name = 'RequiresPTags';"));
             Assert.Contains("1 entries updated", b.Post("btnRebuildSearchData").Post("btnRebuildSearchDataConfirm").Text);
             Assert.Equal("advice debt money problems", SiteFixture.Sql("SELECT SearchTerms FROM LIEntry;"));
+            var page = b.Post("btnDeleteData").Html;
+            b.Get("LIS.aspx").Post("logOutButton").Html = page;
+            Assert.Equal("/ValidateUser.aspx?return=DatabaseUpdater.aspx", b.Post("btnDeleteDataConfirm").Url);
+            Assert.Equal("1", SiteFixture.Sql("SELECT COUNT(*) FROM LIEntry;"));
+            b.LogIn("admin", "Secret-1", "DatabaseUpdater.aspx");
             Assert.Contains("All data deleted", b.Post("btnDeleteData").Post("btnDeleteDataConfirm").Text);
             Assert.Equal("0", SiteFixture.Sql("SELECT COUNT(*) FROM LIEntry;"));
         }

@@ -196,6 +196,19 @@ namespace Logic.Tests
         }
 
         [Fact]
+        public void TestDatabaseFileTakesThePathAfterDataSourceWrittenWithSpaces()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "LogicTests-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            string file = Path.Combine(folder, "lis.mdb");
+            File.WriteAllText(file, "");
+            string result;
+            Assert.Equal(file, ConfigLogic.TestDatabaseFile("Provider=Microsoft.ACE.OLEDB.12.0; Data Source = " + file, out result));
+            Assert.Equal("File appears to be valid", result);
+            Directory.Delete(folder, true);
+        }
+
+        [Fact]
         public void ServiceLogicChecksTheUserAndRefusesToSynchroniseAnEditableDatabase()
         {
             string result = Site.Run(() =>
