@@ -215,7 +215,7 @@ Public Class IndexEntry
             Return ""
         End Get
     End Property
-    Private ReadOnly Property ErrorIDataErrorInfo(ByVal columnName As String) As String Implements IDataErrorInfo.Item
+    Private ReadOnly Property IDataErrorInfo_Item(ByVal columnName As String) As String Implements IDataErrorInfo.Item
         Get
             ' There are no per-column errors, so the grid shows only the row-level Error.
             Return ""

@@ -216,7 +216,7 @@ Public Class LIEntry
         RaiseEvent HasChangedChanged(Me, New System.EventArgs)
     End Sub
 
-    Public Sub Save(ByVal Database As liDB, ByRef CurrentUser As String, ByRef StopListItems() As String, ByVal NumberOfSopListItems As Integer)
+    Public Sub Save(ByVal Database As liDB, ByRef CurrentUser As String, ByRef StopListItems() As String, ByVal NumberOfStopListItems As Integer)
         Dim strSQLStatement As String
         Dim intLoop As Integer
         Dim intRecordCount As Integer
@@ -281,7 +281,7 @@ Public Class LIEntry
                 strSQLStatement = strSQLStatement & ", '" _
                         & SQLSafe(CurrentUser) _
                         & "')"
-                intRecordCount = Database.ExecuteDirect(strSQLStatement)
+                Database.ExecuteDirect(strSQLStatement)
             Catch ex As Exception
                 Database.Rollback()
                 Throw New Exception("Problem inserting a new database entry." & vbCrLf & "Problem is: " & ex.Message)
@@ -713,20 +713,18 @@ NextOuterLoop:
     ''' pointing at a removed ItemId.
     ''' </summary>
     Public Sub Delete(ByVal Database As liDB)
-        Dim intRecordCount As Integer
-
         Try
-            intRecordCount = Database.ExecuteDirect("DELETE * FROM LIIndexEntry WHERE [ItemId] =" & Str(mDataKeyField))
+            Database.ExecuteDirect("DELETE * FROM LIIndexEntry WHERE [ItemId] =" & Str(mDataKeyField))
         Catch e As Exception
             Throw New Exception("Problem deleting indexes from item" & Str(mDataKeyField) & "." & vbCrLf & "Problem is: " & e.Message)
         End Try
         Try
-            intRecordCount = Database.ExecuteDirect("DELETE * FROM LILink WHERE [ItemId] =" & Str(mDataKeyField))
+            Database.ExecuteDirect("DELETE * FROM LILink WHERE [ItemId] =" & Str(mDataKeyField))
         Catch e As Exception
             Throw New Exception("Problem deleting indexes from item" & Str(mDataKeyField) & "." & vbCrLf & "Problem is: " & e.Message)
         End Try
         Try
-            intRecordCount = Database.ExecuteDirect("DELETE * FROM LIEntry WHERE [ItemId] =" & Str(mDataKeyField))
+            Database.ExecuteDirect("DELETE * FROM LIEntry WHERE [ItemId] =" & Str(mDataKeyField))
         Catch e As Exception
             Throw New Exception("Problem deleting item" & Str(mDataKeyField) & "." & vbCrLf & "Problem is: " & e.Message)
         End Try

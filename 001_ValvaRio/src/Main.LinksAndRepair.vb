@@ -349,7 +349,7 @@ Partial Public Class Main
         ' third arg is the dropped data
 
         ' prevent attempts to insert web addresses into the document grid
-        If DroppedData.ToUpper.StartsWith("HTTP") AndAlso CType(Grid, DataGrid).Name = "gridDocumentLinks" Then
+        If DroppedData.ToUpper.StartsWith("HTTP") AndAlso Grid.Name = "gridDocumentLinks" Then
             MessageBox.Show("You have dragged a web address onto the document links; use the web links instead.", "Inappropriate drop", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
@@ -364,7 +364,7 @@ Partial Public Class Main
             Grid(HitTest.Row, 1) = DroppedData
         Else
             ' if the item is dropped on the grid but not on a row - add a new row
-            If CType(Grid, DataGrid).Name = "gridDocumentLinks" Then
+            If Grid.Name = "gridDocumentLinks" Then
                 Dim newdoclink As New DocumentLink
                 newdoclink.Address = DroppedData
                 DatabaseEntry.DocumentLinks.Add(newdoclink)

@@ -73,10 +73,10 @@ Public Class liDB
         Return mDBResults.GetInt16(mDBResults.GetOrdinal(FieldName))
     End Function
     Public Function GetInt32(ByVal Ordinal As Integer) As Int32
-        Return CInt(mDBResults.GetInt32(Ordinal))
+        Return mDBResults.GetInt32(Ordinal)
     End Function
     Public Function GetInt32(ByVal FieldName As String) As Int32
-        Return CInt(mDBResults.GetInt32(mDBResults.GetOrdinal(FieldName)))
+        Return mDBResults.GetInt32(mDBResults.GetOrdinal(FieldName))
     End Function
     Public Function GetDateTime(ByVal Ordinal As Integer) As Date
         Return mDBResults.GetDateTime(Ordinal)
