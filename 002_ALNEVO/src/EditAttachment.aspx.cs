@@ -20,7 +20,7 @@ namespace ALNEVO
 
             string available2AnonymousInput = GetTrimmedResponse("Available2Anonymous");
             string attachmentNameInput = GetTrimmedResponse("AttachmentName");
-            bool availableInput2Anonymous= available2AnonymousInput == "on";
+            bool available2Anonymous= available2AnonymousInput == "on";
 
 			// these are the items needed to identify the item on which we are operating
             string operInput = GetTrimmedResponse("oper");
@@ -63,7 +63,7 @@ namespace ALNEVO
                     response.Text = AttachmentLogic.DeleteAttachment(idInput, cv);
                     break;
                 case "edit":
-                    response.Text = AttachmentLogic.ChangeAttachment(idInput, attachmentNameInput, availableInput2Anonymous, cv);
+                    response.Text = AttachmentLogic.ChangeAttachment(idInput, attachmentNameInput, available2Anonymous, cv);
                     break;
                 default:
                     response.Text = string.Empty;

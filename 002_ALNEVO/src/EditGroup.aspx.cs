@@ -24,10 +24,10 @@ namespace ALNEVO
             string showSoftKeysInput = GetTrimmedResponse("ShowSoftKeys");
             string showLoginInput = GetTrimmedResponse("ShowLogin");
             string showChangePasswordInput = GetTrimmedResponse("ShowChangePassword");
-            bool showMoreInput2 = showMoreInput == "on";
-            bool showSoftKeysInput2 = showSoftKeysInput == "on";
-            bool showLoginInput2 = showLoginInput == "on";
-            bool showChangePasswordInput2 = showChangePasswordInput == "on";
+            bool showMore = showMoreInput == "on";
+            bool showSoftKeys = showSoftKeysInput == "on";
+            bool showLogin = showLoginInput == "on";
+            bool showChangePassword = showChangePasswordInput == "on";
 
 			// these are the items needed to identify the item on which we are operating
             string operInput = GetTrimmedResponse("oper");
@@ -77,13 +77,13 @@ namespace ALNEVO
             switch (operInput)
             {
                 case "add":
-                    response.Text = AccessLogic.AddGroup(new LisGroup(groupIdInput, descriptionInput, showMoreInput2, showSoftKeysInput2, showLoginInput2, showChangePasswordInput2), cv);
+                    response.Text = AccessLogic.AddGroup(new LisGroup(groupIdInput, descriptionInput, showMore, showSoftKeys, showLogin, showChangePassword), cv);
                     break;
                 case "del":
                     response.Text = AccessLogic.DeleteGroup(idInput, cv);
                     break;
                 case "edit":
-                    response.Text = AccessLogic.ChangeGroup(new LisGroup(idInput, descriptionInput, showMoreInput2, showSoftKeysInput2, showLoginInput2, showChangePasswordInput2), cv);
+                    response.Text = AccessLogic.ChangeGroup(new LisGroup(idInput, descriptionInput, showMore, showSoftKeys, showLogin, showChangePassword), cv);
                     break;
                 default:
                     response.Text = string.Empty;

@@ -121,15 +121,15 @@ namespace ALNEVO
                     webLinkDataLoad.Text += "{" + String.Format(" LinkId: 'New{0}', SequenceNumber: {1}, Address: '{2}', AddressDescription: '{3}' ",
                                                         newLinkIdCounter, component[0], Helpers.JsEscape(component[1]), Helpers.JsEscape(component[2])) + "}";
                     newLinkIdCounter++;
-                    LisLink newLink1 = new LisLink(0, true, Int32.Parse(component[0]), component[1], component[2]);
-                    allLinks.Add(newLink1);
+                    LisLink newLink = new LisLink(0, true, Int32.Parse(component[0]), component[1], component[2]);
+                    allLinks.Add(newLink);
                 }
                 else
                 {
                     webLinkDataLoad.Text += "{" + String.Format(" LinkId: '{0}', SequenceNumber: {1}, Address: '{2}', AddressDescription: '{3}' ",
                                                         component[0], component[1], Helpers.JsEscape(component[2]), Helpers.JsEscape(component[3])) + "}";
-                    LisLink newLink2 = new LisLink(Int32.Parse(component[0]), true, Int32.Parse(component[1]), component[2], component[3]);
-                    allLinks.Add(newLink2);
+                    LisLink newLink = new LisLink(Int32.Parse(component[0]), true, Int32.Parse(component[1]), component[2], component[3]);
+                    allLinks.Add(newLink);
                 }
             }
             webLinkDataLoad.Text += Environment.NewLine + "];" + Environment.NewLine + "</script>";
@@ -158,15 +158,15 @@ namespace ALNEVO
                     docLinkDataLoad.Text += "{" + String.Format(" LinkId: 'New{0}', SequenceNumber: {1}, Address: '{2}', AddressDescription: '{3}' ",
                                                         newLinkIdCounter, component[0], Helpers.JsEscape(component[1]), Helpers.JsEscape(component[2])) + "}";
                     newLinkIdCounter++;
-                    LisLink newLink1 = new LisLink(0, false, Int32.Parse(component[0]), component[1], component[2]);
-                    allLinks.Add(newLink1);
+                    LisLink newLink = new LisLink(0, false, Int32.Parse(component[0]), component[1], component[2]);
+                    allLinks.Add(newLink);
                 }
                 else
                 {
                     docLinkDataLoad.Text += "{" + String.Format(" LinkId: '{0}', SequenceNumber: {1}, Address: '{2}', AddressDescription: '{3}' ",
                                                         component[0], component[1], Helpers.JsEscape(component[2]), Helpers.JsEscape(component[3])) + "}";
-                    LisLink newLink2 = new LisLink(Int32.Parse(component[0]), false, Int32.Parse(component[1]), component[2], component[3]);
-                    allLinks.Add(newLink2);
+                    LisLink newLink = new LisLink(Int32.Parse(component[0]), false, Int32.Parse(component[1]), component[2], component[3]);
+                    allLinks.Add(newLink);
                 }
             }
             docLinkDataLoad.Text += Environment.NewLine + "];" + Environment.NewLine + "</script>";
@@ -205,15 +205,15 @@ namespace ALNEVO
 
             //check that the length of entered terms does not exceed 150 chars
             List<string> originalTerms = Helpers.ParseTermsFromString(txtSearchTerms.Text, ',', config);
-            string searchTermsTooLongerName = String.Empty;
-            foreach (string tt in originalTerms)
+            string tooLongTerms = String.Empty;
+            foreach (string term in originalTerms)
             {
-                if (tt.Length > 150)
-                { searchTermsTooLongerName += String.Format("<br/>{0}<br/>Length is: {1} characters", tt, tt.Length); }
+                if (term.Length > 150)
+                { tooLongTerms += String.Format("<br/>{0}<br/>Length is: {1} characters", term, term.Length); }
             }
-            if (!String.IsNullOrEmpty(searchTermsTooLongerName))
+            if (!String.IsNullOrEmpty(tooLongTerms))
             {
-                litSearchTermTooLong.Text = "The following alternate index entry(s) are longer than 150 characters: " + searchTermsTooLongerName;
+                litSearchTermTooLong.Text = "The following alternate index entry(s) are longer than 150 characters: " + tooLongTerms;
                 pnlSearchTermTooLong.Visible = true;
                 return;
             }

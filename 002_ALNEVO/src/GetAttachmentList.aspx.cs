@@ -82,7 +82,6 @@ namespace ALNEVO
 			// the result is rounded up to whole pages of the requested size
 			// and is never less than 1
 			int totalPages = Math.Max(1, (allItems.Count + rows - 1) / rows);
-			StringBuilder sb = new StringBuilder();
 			
 			// create the jqGrid XML file
 			XmlWriter writer = new XmlTextWriter(Response.OutputStream, Encoding.UTF8);

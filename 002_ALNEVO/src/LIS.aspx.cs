@@ -346,7 +346,7 @@ namespace ALNEVO
         {
             ConfigLogic.GetConfigurationValues(false);
 
-            Session.Add("SavedSearchResultIds", (List<int>)ViewState["SavedSearchResultIds"]);
+            Session.Add("SavedSearchResultIds", ViewState["SavedSearchResultIds"]);
             Response.Redirect("SearchResults.aspx");
         }
         protected string GetPopularityImage(Model.Enums.Popularity popularity)
@@ -494,19 +494,19 @@ namespace ALNEVO
             searchResults.Visible = true;
 
             // Find unpopular items
-            var popularList = new List<SearchResult>();
+            var obscureList = new List<SearchResult>();
             if (!showObscureItems)
             {
-                popularList = RemoveObscureItems(results);
+                obscureList = RemoveObscureItems(results);
             }
 
             resultItems.DataSource = results;
             resultItems.DataBind();
-            if (popularList.Count > 0)
+            if (obscureList.Count > 0)
             {
                 obscureItemsPrompt.Visible = true;
                 obscureItemsList.Visible = true;
-                obscureItemsList.DataSource = popularList;
+                obscureItemsList.DataSource = obscureList;
                 obscureItemsList.DataBind();
             }
             else
@@ -535,17 +535,17 @@ namespace ALNEVO
         }
         private List<SearchResult> RemoveObscureItems(List<SearchResult> searchResults)
         {
-            var popularList = new List<SearchResult>();
+            var obscureList = new List<SearchResult>();
             for (var index = searchResults.Count - 1; index >= 0; index--)
             {
                 if (searchResults[index].ItemPopularity == Model.Enums.Popularity.obscure)
                 {
-                    popularList.Add(searchResults[index]);
+                    obscureList.Add(searchResults[index]);
                     searchResults.RemoveAt(index);
                 }
 
             }
-            return popularList;
+            return obscureList;
         }
         private string ShowSingleItem(string itemIdText, AccessToken accessToken, Model.ConfigurationValues config)
         {

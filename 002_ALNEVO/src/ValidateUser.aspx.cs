@@ -50,7 +50,7 @@ namespace ALNEVO
                     if (acLevel == AccessLevel.webuser)
                     { AccessLogic.AllowAccess(txtUserId.Text, acLevel, AccessLogic.GetGroupForUser(txtUserId.Text, config)); }
                     else
-                    { AccessLogic.AllowAccess(txtUserId.Text, acLevel, (LisGroup)null); }
+                    { AccessLogic.AllowAccess(txtUserId.Text, acLevel, null); }
 
                     if (String.IsNullOrEmpty(Request.QueryString["return"]) || !IsLocalReturn(Request.QueryString["return"]))
                     { Response.Redirect("Lis.aspx"); }

@@ -54,9 +54,7 @@ namespace Logic
                 ErrorLogic.InternalError(InternalErrorCode.backafterlogout);
             }
 
-            var accessToken = (AccessToken)viewstate["CurrentUser"];
-
-            return accessToken;
+            return (AccessToken)viewstate["CurrentUser"];
         }
 
         public static bool IsUserLoggedOn()

@@ -33,7 +33,7 @@ namespace Logic
         /// </summary>
         public static void ReportError(string errorMessage, string requestUrl, String errorEmailAddress)
         {
-            StringBuilder message = new StringBuilder((2000));
+            StringBuilder message = new StringBuilder(2000);
             message.AppendLine("Error in the ALNEVO application.");
             message.AppendLine(string.Empty);
             message.AppendLine("Problem found in page: " + requestUrl);

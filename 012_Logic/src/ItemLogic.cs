@@ -159,15 +159,15 @@ namespace Logic
                 returnValue = "file:///" + linkText;
             }
 
-            foreach (KeyValuePair<string, string> replaceMent in config.DocumentLinkReplacements)
+            foreach (KeyValuePair<string, string> replacement in config.DocumentLinkReplacements)
             {
                 // Entries with an empty key are skipped, because replacing an empty string is not
                 // meaningful.
-                if (!string.IsNullOrEmpty(replaceMent.Key))
+                if (!string.IsNullOrEmpty(replacement.Key))
                 {
                     // Replacements run in dictionary order on the accumulated text, so one
                     // replacement can affect the input to the next.
-                    returnValue = Helpers.ReplaceAnyCase(returnValue, replaceMent.Key, replaceMent.Value);
+                    returnValue = Helpers.ReplaceAnyCase(returnValue, replacement.Key, replacement.Value);
                 }
             }
 

@@ -119,8 +119,6 @@ namespace Logic
                         return result;
                     }
 
-                    string[] searchTokens = result.NewSearchString.Split(' ');
-
                     // "R" orders by date; any other value orders by title, both after popularity.
                     if (sortOrder == "R")
                     {
@@ -343,28 +341,28 @@ namespace Logic
         /// <returns>A string indicating what is wrong with the tags, or an empty string is everything is OK.</returns>
         public static string ValidateHideTags(string itemText)
         {
-            int startPage = 0;
+            int startPos = 0;
             // The tag opening is matched without its closing "]" because group names follow inside
             // the tag, e.g. "[HideFrom g1 g2]".
-            int tagStartIndex = itemText.ToLower().IndexOf(@"[hidefrom", startPage);
+            int tagStartIndex = itemText.ToLower().IndexOf(@"[hidefrom", startPos);
             while (tagStartIndex >= 0)
             {
                 int tagEndIndex = itemText.ToLower().IndexOf(@"]", tagStartIndex);
-                startPage = tagEndIndex;
+                startPos = tagEndIndex;
                 if (tagEndIndex < 0)
                 {
                     return @"The item's text has a '[HideFrom' tag that does not have a closing ']'.";
                 }
                 else
                 {
-                    int endTokenIndex = itemText.ToLower().IndexOf(@"[/hidefrom]", startPage);
+                    int endTokenIndex = itemText.ToLower().IndexOf(@"[/hidefrom]", startPos);
                     if (endTokenIndex < 0)
                     {
                         return @"The item's text contains a '[HideFrom]' tag that doesn't have a matching '[/HideFrom]' tag.";
                     }
                     else
                     {
-                        int nestedTagStartIndex = itemText.ToLower().IndexOf(@"[hidefrom", startPage);
+                        int nestedTagStartIndex = itemText.ToLower().IndexOf(@"[hidefrom", startPos);
                         // Nesting is rejected: another opening tag before this block's closing tag
                         // is an error.
                         if (nestedTagStartIndex >= 0 && nestedTagStartIndex < endTokenIndex)
@@ -377,9 +375,9 @@ namespace Logic
                         }
                         else
                         {
-                            startPage = endTokenIndex + 11;
+                            startPos = endTokenIndex + 11;
                             // The search for the next block uses the shorter "[hide" prefix.
-                            tagStartIndex = itemText.ToLower().IndexOf(@"[hide", startPage);
+                            tagStartIndex = itemText.ToLower().IndexOf(@"[hide", startPos);
                         }
                     }
                 }

@@ -19,8 +19,7 @@ namespace Logic {
       }
 
       // DateLastModified is dropped in the Basic...
-      List<Model.BasicItemData> returnValue = configValues.UseSql ? DataAccess.SqlDatabase.GetBasicItemList(configValues) : DataAccess.AccessDatabase.GetBasicItemList(configValues);
-      return returnValue;
+      return configValues.UseSql ? DataAccess.SqlDatabase.GetBasicItemList(configValues) : DataAccess.AccessDatabase.GetBasicItemList(configValues);
     }
 
     // Get all the items and title for the LIS host (without the check as to whether the web source is updateable)
@@ -31,8 +30,7 @@ namespace Logic {
       }
 
       // DateLastModified is dropped in the Basic...
-      List<Model.BasicItemData> returnValue = configValues.UseSql ? DataAccess.SqlDatabase.GetBasicItemList(configValues) : DataAccess.AccessDatabase.GetBasicItemList(configValues);
-      return returnValue;
+      return configValues.UseSql ? DataAccess.SqlDatabase.GetBasicItemList(configValues) : DataAccess.AccessDatabase.GetBasicItemList(configValues);
     }
 
     // Delete a record from the database (the web source database)
@@ -306,9 +304,9 @@ namespace Logic {
           break;
         }
         if (toIndex >= localGroups.Count) {
-          var aRes = AccessLogic.AddGroup(newGroups[fromIndex], configValues);
-          if (aRes != string.Empty) {
-            throw new Exception("Problem adding a group from the source database: " + aRes);
+          var addError = AccessLogic.AddGroup(newGroups[fromIndex], configValues);
+          if (addError != string.Empty) {
+            throw new Exception("Problem adding a group from the source database: " + addError);
           }
           fromIndex++;
           continue;
@@ -317,9 +315,9 @@ namespace Logic {
         // The method where they each have objects
         switch (newGroups[fromIndex].GroupId.CompareTo(localGroups[toIndex].GroupId)) {
         case -1:
-          var bRes = AccessLogic.AddGroup(newGroups[fromIndex], configValues);
-          if (bRes != string.Empty) {
-            throw new Exception("Problem adding a group from the source database: " + bRes);
+          var addError = AccessLogic.AddGroup(newGroups[fromIndex], configValues);
+          if (addError != string.Empty) {
+            throw new Exception("Problem adding a group from the source database: " + addError);
           }
           fromIndex++;
           break;
@@ -330,9 +328,9 @@ namespace Logic {
             || newGroups[fromIndex].ShowSoftKeys != localGroups[toIndex].ShowSoftKeys
             || newGroups[fromIndex].ShowLogin != localGroups[toIndex].ShowLogin
             || newGroups[fromIndex].ShowChangePassword != localGroups[toIndex].ShowChangePassword) {
-            var cRes = AccessLogic.ChangeGroup(newGroups[fromIndex], configValues);
-            if (cRes != string.Empty) {
-              throw new Exception("Problem changing a group from the source database: " + cRes);
+            var changeError = AccessLogic.ChangeGroup(newGroups[fromIndex], configValues);
+            if (changeError != string.Empty) {
+              throw new Exception("Problem changing a group from the source database: " + changeError);
             }
           }
           fromIndex++;
@@ -371,9 +369,9 @@ namespace Logic {
       while (fromIndex < newGroups.Count || toIndex < localGroups.Count) {
         // Check for the limits
         if (fromIndex >= newGroups.Count) {
-          var aRes = AccessLogic.DeleteGroup(localGroups[toIndex].GroupId, configValues);
-          if (aRes != string.Empty) {
-            throw new Exception("Problem deleting a group from the target database: " + aRes);
+          var deleteError = AccessLogic.DeleteGroup(localGroups[toIndex].GroupId, configValues);
+          if (deleteError != string.Empty) {
+            throw new Exception("Problem deleting a group from the target database: " + deleteError);
           }
           toIndex++;
           continue;
@@ -388,9 +386,9 @@ namespace Logic {
           fromIndex++;
           break;
         case 1:
-          var bRes = AccessLogic.DeleteGroup(localGroups[toIndex].GroupId, configValues);
-          if (bRes != string.Empty) {
-            throw new Exception("Problem deleting a group from the target database: " + bRes);
+          var deleteError = AccessLogic.DeleteGroup(localGroups[toIndex].GroupId, configValues);
+          if (deleteError != string.Empty) {
+            throw new Exception("Problem deleting a group from the target database: " + deleteError);
           }
           toIndex++;
           break;
