@@ -15,28 +15,28 @@ Module Main
         Dim NumberOfBackupsToKeep As Integer
         Dim OverwriteBackup As Boolean
 
-        Dim LogExceptionType As Char() = New Char(1) {}
+        Dim Separator As Char() = New Char(1) {}
         Dim Parameters As String()
         Dim DP As DirectoryInfo
         Dim LogFS As FileStream
         Dim LogWriter As StreamWriter
-        Dim Job As Integer
+        Dim Part As Integer
         Dim Index As Integer
         Dim DBFile As FileInfo
         Dim BackupTime As DateTime
 
-        LogExceptionType(0) = "~"c
+        Separator(0) = "~"c
         Console.WriteLine("Processing command...")
         Console.WriteLine(Microsoft.VisualBasic.Command().Trim())
-        Parameters = Microsoft.VisualBasic.Command().Split(LogExceptionType)
+        Parameters = Microsoft.VisualBasic.Command().Split(Separator)
         ' A command line with no "~" yields one part and fails here with code 1.
         If Parameters.Length <> 5 And Parameters.Length <> 6 Then
             Console.WriteLine("The command line must have 5 or 6 components separated by a ~ character")
             Return 1
         End If
 
-        For Job = 0 To Parameters.Length - 1
-            Parameters(Job) = Parameters(Job).Trim
+        For Part = 0 To Parameters.Length - 1
+            Parameters(Part) = Parameters(Part).Trim
         Next
 
         ' Used only in auto mode when the sixth part is absent; overwrite mode never reads it.

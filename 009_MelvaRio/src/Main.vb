@@ -361,7 +361,7 @@ Public Class Main
         OpenFileDialog.FileName = txtDbFileName.Text
         OpenFileDialog.DereferenceLinks = True
         OpenFileDialog.ValidateNames = True
-        If CInt(OpenFileDialog.ShowDialog) = CInt(DialogResult.OK) Then
+        If OpenFileDialog.ShowDialog = DialogResult.OK Then
             txtDbFileName.Text = OpenFileDialog.FileName
         End If
 

@@ -483,18 +483,18 @@ Public Class Main
         Catch
             ' Ignore the error if the table already exists
         End Try
-        Dim boolUserTableExists As Boolean = False
+        Dim boolUserTableCreated As Boolean = False
         strProcessToExecute = "CREATE TABLE LIWebUser ([UserId] text(50) NOT NULL PRIMARY KEY, [Password] text(50) NOT NULL, GroupId varchar(10) REFERENCES LIGroup (GroupId));"
-        ' boolUserTableExists becomes True only when this CREATE succeeds, meaning the table was
+        ' boolUserTableCreated becomes True only when this CREATE succeeds, meaning the table was
         ' just made and already has a GroupId column. It stays False when the table was already
         ' there, which is what sends the code into the GroupId check below.
         Try
             objLIDatabase.ExecuteDirect(strProcessToExecute)
-            boolUserTableExists = True
+            boolUserTableCreated = True
         Catch
             ' Ignore the error if the table already exists
         End Try
-        If Not boolUserTableExists Then
+        If Not boolUserTableCreated Then
             ' Make sure the LIWebUser table has GroupId data
             objLIDatabase.ExecuteToResults("Select * From LIWebUser")
             Try
@@ -946,12 +946,12 @@ Public Class Main
 
         Dim strErrorText As String = e.Message
         Try
-            Dim objSourceFile As FileStream
+            Dim objLogFile As FileStream
             Dim strLogFileName As String = System.IO.Path.Combine(Application.StartupPath, "Error.log")
             ' Append mode creates the log when absent and otherwise adds to its end.
-            objSourceFile = New FileStream(strLogFileName, System.IO.FileMode.Append)
+            objLogFile = New FileStream(strLogFileName, System.IO.FileMode.Append)
             ' ASCII encoding writes any non-ASCII character in the message or trace as "?".
-            Dim ostreamErrorFile As StreamWriter = New StreamWriter(objSourceFile, System.Text.Encoding.ASCII)
+            Dim ostreamErrorFile As StreamWriter = New StreamWriter(objLogFile, System.Text.Encoding.ASCII)
             ostreamErrorFile.WriteLine("=========================================================================================")
             ostreamErrorFile.WriteLine("Please send this file to errors@vendor.example")
             ostreamErrorFile.WriteLine("Thank you for your assistance and our apology")
