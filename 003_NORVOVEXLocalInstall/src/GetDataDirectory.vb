@@ -54,14 +54,14 @@ Public Class GetDataDirectory
         ' only dbFullPath marks an accepted choice.
         databaseDirectory = fi.DirectoryName
 
-        Dim tstr As String
+        Dim directoryProblem As String
         'Test the directory for the database file
-        tstr = TestDirectory(fi.DirectoryName)
+        directoryProblem = TestDirectory(fi.DirectoryName)
 
         ' An empty result means the folder passed; any other text names the problem and is shown
         ' to the user.
-        If tstr <> "" Then
-            System.Windows.Forms.MessageBox.Show("The database does not seem to be set up correctly.  You might need to install/reinstall the system." & vbCrLf & "See the installation Guide at www.installguide.example/guide for more information." & vbCrLf & vbCrLf & "Problem is:" & vbCrLf & tstr, "Problem with the selected directory", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+        If directoryProblem <> "" Then
+            System.Windows.Forms.MessageBox.Show("The database does not seem to be set up correctly.  You might need to install/reinstall the system." & vbCrLf & "See the installation Guide at www.installguide.example/guide for more information." & vbCrLf & vbCrLf & "Problem is:" & vbCrLf & directoryProblem, "Problem with the selected directory", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             txtDBFileName.Focus()
             Exit Sub
         End If

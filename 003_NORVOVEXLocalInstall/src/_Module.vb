@@ -23,8 +23,8 @@ Module _Module
                                    "Needs update", _
                                    MessageBoxButtons.YesNo, _
                                    MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                    Dim jk As New GetDataDirectory
-                    jk.ShowDialog()
+                    Dim directoryForm As New GetDataDirectory
+                    directoryForm.ShowDialog()
                     If dbFullPath = "" Then
                         Application.Exit()
                         Exit Sub
@@ -48,8 +48,8 @@ Module _Module
                                    MessageBoxButtons.YesNo, _
                                    MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
 
-                    Dim jk As New GetDataDirectory
-                    jk.ShowDialog()
+                    Dim directoryForm As New GetDataDirectory
+                    directoryForm.ShowDialog()
                     If dbFullPath = "" Then
                         Application.Exit()
                         Exit Sub
@@ -63,8 +63,8 @@ Module _Module
                 Shell(Path.Combine(Application.StartupPath, "ValvaRio.exe"), AppWinStyle.NormalFocus)
             End If
         Else
-            Dim jk As New GetDataDirectory
-            jk.ShowDialog()
+            Dim directoryForm As New GetDataDirectory
+            directoryForm.ShowDialog()
             If dbFullPath = "" Then
                 Application.Exit()
                 Exit Sub

@@ -134,7 +134,7 @@ Public Class Main
         Dim sCheckFile As String
         Dim LISLinksFound As Boolean
 
-        Dim docPrefix As String
+        Dim attachmentName As String
 
         'Set the user agent to Chrome on Windows 7 64-bit
         Try
@@ -197,10 +197,10 @@ Public Class Main
         End If
 
         iCount = 0
-        Dim ix2 As Integer = 0
+        Dim failedCount As Integer = 0
 
         labWebChecked.Text = "Web links checked: " & iCount.ToString
-        labWebFailed.Text = "Web links failed: " & ix2.ToString
+        labWebFailed.Text = "Web links failed: " & failedCount.ToString
         pbWebLinks.Minimum = 0
         pbWebLinks.Maximum = webLinks.Length
         pbWebLinks.Value = 0
@@ -274,8 +274,8 @@ Public Class Main
                 If sProblem <> "" Then
                     sw.WriteLine("Database Id: {0} Item: {1}", webLinks(ix).ItemId.ToString, webLinks(ix).ItemTitle)
                     sw.WriteLine("   Internal web link problem: {0}", sProblem)
-                    ix2 = ix2 + 1
-                    labWebFailed.Text = "Web links failed: " & ix2.ToString
+                    failedCount = failedCount + 1
+                    labWebFailed.Text = "Web links failed: " & failedCount.ToString
                     Application.DoEvents()
                     LISLinksFound = True
                 End If
@@ -283,19 +283,19 @@ Public Class Main
                 If Not webService.IsAttachmentPresent(txtUserId.Text, txtPassword.Text, sCheckFile.Substring(7)) Then
                     sw.WriteLine("Database Id: {0} Item: {1}", webLinks(ix).ItemId.ToString, webLinks(ix).ItemTitle)
                     sw.WriteLine("   File: {0} doesn't exist in the document library", sCheckFile.Substring(7))
-                    ix2 = ix2 + 1
-                    labWebFailed.Text = "Web links failed: " & ix2.ToString
+                    failedCount = failedCount + 1
+                    labWebFailed.Text = "Web links failed: " & failedCount.ToString
                     Application.DoEvents()
                     LISLinksFound = True
                 End If
                 'GetAttachment.aspx?f=
             ElseIf sCheckFile.ToLower.IndexOf("getattachment.aspx?f=") >= 0 Then
-                docPrefix = sCheckFile.Substring(sCheckFile.ToLower.IndexOf("getattachment.aspx?f=") + 21)
-                If Not webService.IsAttachmentPresent(txtUserId.Text, txtPassword.Text, docPrefix) Then
+                attachmentName = sCheckFile.Substring(sCheckFile.ToLower.IndexOf("getattachment.aspx?f=") + 21)
+                If Not webService.IsAttachmentPresent(txtUserId.Text, txtPassword.Text, attachmentName) Then
                     sw.WriteLine("Database Id: {0} Item: {1}", webLinks(ix).ItemId.ToString, webLinks(ix).ItemTitle)
-                    sw.WriteLine("   File: {0} doesn't exist in the document library", docPrefix)
-                    ix2 = ix2 + 1
-                    labWebFailed.Text = "Web links failed: " & ix2.ToString
+                    sw.WriteLine("   File: {0} doesn't exist in the document library", attachmentName)
+                    failedCount = failedCount + 1
+                    labWebFailed.Text = "Web links failed: " & failedCount.ToString
                     Application.DoEvents()
                     LISLinksFound = True
                 End If
@@ -308,8 +308,8 @@ Public Class Main
                 Catch ex As Exception
                     sw.WriteLine("Database Id: {0} Item: {1}", webLinks(ix).ItemId.ToString, webLinks(ix).ItemTitle)
                     sw.WriteLine("   Web link: {0} {1} failed: {2}", webLinks(ix).SequenceNumber.ToString, webLinks(ix).Url, ex.Message)
-                    ix2 = ix2 + 1
-                    labWebFailed.Text = "Web links failed: " & ix2.ToString
+                    failedCount = failedCount + 1
+                    labWebFailed.Text = "Web links failed: " & failedCount.ToString
                     Application.DoEvents()
                     LISLinksFound = True
                 End Try
@@ -334,8 +334,8 @@ Public Class Main
                     Catch ex As Exception
                         sw.WriteLine("Database Id: {0} Item: {1}", webLinks(ix).ItemId.ToString, webLinks(ix).ItemTitle)
                         sw.WriteLine("   Web link: {0} {1} failed: {2}", webLinks(ix).SequenceNumber.ToString, webLinks(ix).Url, ex.Message)
-                        ix2 = ix2 + 1
-                        labWebFailed.Text = "Web links failed: " & ix2.ToString
+                        failedCount = failedCount + 1
+                        labWebFailed.Text = "Web links failed: " & failedCount.ToString
                         Application.DoEvents()
                         LISLinksFound = True
                     End Try
@@ -370,8 +370,7 @@ NextLink:
     End Sub
 
     Private Sub timerPreventSleep_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles timerPreventSleep.Tick
-        ' 1 is ES_SYSTEM_REQUIRED.
-        SetThreadExecutionState(1)
+        SetThreadExecutionState(ES_SYSTEM_REQUIRED)
     End Sub
 
     Sub DisableFields()

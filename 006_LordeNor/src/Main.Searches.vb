@@ -323,7 +323,7 @@ Partial Public Class Main
         Help.ShowHelp(Me, path, HelpNavigator.TableOfContents)
     End Sub
 
-    Private Sub InetSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSoft1.Click
+    Private Sub btnSoft1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSoft1.Click
         DoSoftButtonAction(0, btnSoft1)
     End Sub
 

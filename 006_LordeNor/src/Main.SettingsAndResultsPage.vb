@@ -196,7 +196,7 @@ Partial Public Class Main
                 Me.panelHidden = False
                 ' The countdown starts at 3 ticks, giving a short grace period before the panel
                 ' hides again.
-                Me.intTicksToHide = 3
+                Me.intTicksToHide = ticksBeforeHiding
                 Me.screenTimer.Enabled = True
             End If
         End If
@@ -221,7 +221,7 @@ Partial Public Class Main
         Dim rectPanel2 As Rectangle = Me.RectangleToScreen(rectPanel)
 
         If rectPanel2.Contains(mousePosition) Then  'have it held at 3 until the mouse moves off
-            Me.intTicksToHide = 3
+            Me.intTicksToHide = ticksBeforeHiding
         Else
             Me.intTicksToHide -= 1
             If Me.intTicksToHide <= 0 Then
@@ -404,7 +404,7 @@ Partial Public Class Main
                                 ' Whether to hide the path comes only from the shared control
                                 ' file, never from the user file. Hidden or not, the href keeps
                                 ' the full path.
-                                If CType(xmlControlData.DocumentElement, System.Xml.XmlElement).SelectSingleNode("hideDocReferences") Is Nothing Then
+                                If xmlControlData.DocumentElement.SelectSingleNode("hideDocReferences") Is Nothing Then
                                     ' Do not hide the file reference. 
                                     If Me.documentURLTextToReplace = "" Then
                                         doc.WriteLine("  <p class=""liLink""><a href=""{0}"" alt="""">{1} ({2})</a></p>", linkHyperlink, Database2.GetString(linkadesOrdinal), Database2.GetString(linkaddressOrdinal))

@@ -174,7 +174,7 @@ Partial Public Class Main
             tbResultSort.Pushed = False
             If LoadUserData(xmlUserControlData, xmlControlData, "resultSortOrder").ToLower = "alphabetic" Then
                 tbResultSort.Pushed = True
-                tbResultSort.ImageIndex = ticksToFlashStopWindow
+                tbResultSort.ImageIndex = 11
                 tbResultSort.ToolTipText = "Results shown alphabetically"
             End If
             ' - Stop New Windows
@@ -261,7 +261,7 @@ Partial Public Class Main
             If autoHide = True Then
                 btnPinned.NormalImage = pinnedImageList.Images(1)
                 panelHidden = False
-                intTicksToHide = 3              ' Hide panel in 3 seconds
+                intTicksToHide = ticksBeforeHiding              ' Hide panel in 3 seconds
                 screenTimer.Enabled = True
                 ToolTip.SetToolTip(btnPinned, "Pin the search pane so it is always visible")
             Else
@@ -373,22 +373,22 @@ Partial Public Class Main
             End If
 
             ' Hide unused soft buttons and let the help text take up the space
-            Dim intNoVisible As Integer = 0
+            Dim hiddenButtonsHeight As Integer = 0
             ' Slots are filled from the first, so the first empty one means all later ones are
             ' empty too. The help label then moves up and grows by the height freed, measured from
             ' the first hidden button.
             If softButtons(0).Action = "" Then
                 Me.btnSoft1.Visible = False : Me.btnSoft2.Visible = False : Me.btnSoft3.Visible = False
-                intNoVisible = Me.labHelp.Top - Me.btnSoft1.Top
+                hiddenButtonsHeight = Me.labHelp.Top - Me.btnSoft1.Top
             ElseIf softButtons(1).Action = "" Then
                 Me.btnSoft2.Visible = False : Me.btnSoft3.Visible = False
-                intNoVisible = Me.labHelp.Top - Me.btnSoft2.Top
+                hiddenButtonsHeight = Me.labHelp.Top - Me.btnSoft2.Top
             ElseIf softButtons(2).Action = "" Then
                 Me.btnSoft3.Visible = False
-                intNoVisible = Me.labHelp.Top - Me.btnSoft3.Top
+                hiddenButtonsHeight = Me.labHelp.Top - Me.btnSoft3.Top
             End If
-            labHelp.Top = labHelp.Top - intNoVisible
-            labHelp.Height = labHelp.Height + intNoVisible
+            labHelp.Top = labHelp.Top - hiddenButtonsHeight
+            labHelp.Height = labHelp.Height + hiddenButtonsHeight
 
             ' Handle URL text replacement
             If Not (.SelectSingleNode("documentURLTextToReplace") Is Nothing) AndAlso .SelectSingleNode("documentURLTextToReplace").InnerText <> "" Then
@@ -405,7 +405,7 @@ Partial Public Class Main
         ' The delegate is held in the hookproc field rather than a local so that it stays
         ' referenced while unmanaged code holds a pointer to it. Passing a null module with the
         ' current thread id limits the hook to this thread.
-        hHook = SetWindowsHookEx(7, hookproc, IntPtr.Zero, AppDomain.GetCurrentThreadId)
+        hHook = SetWindowsHookEx(WH_MOUSE, hookproc, IntPtr.Zero, AppDomain.GetCurrentThreadId)
 
         ' Read the maintenance control file into memory
         If System.IO.File.Exists(Application.StartupPath & "\LIMaintenance.xml") = False Then

@@ -71,13 +71,11 @@ Partial Public Class Main
         Try
 
             Dim NewNode As XmlNode
-            Dim Text As String
 
-            Text = e.Button.Text
             ' Buttons are matched by their Text, so renaming a button in the designer silently
             ' disables its action. Any exception from these calls is swallowed by the surrounding
             ' Try.
-            Select Case Text
+            Select Case e.Button.Text
                 Case "Back"
                     Browser.GoBack()
                 Case "Forward"
@@ -117,11 +115,11 @@ Partial Public Class Main
                     End If
 
                 Case "ResultSort"
-                    If tbResultSort.ImageIndex = ticksToFlashStopWindow Then
+                    If tbResultSort.ImageIndex = 11 Then
                         tbResultSort.ImageIndex = 10
                         tbResultSort.ToolTipText = "Results shown most recent first"
                     Else
-                        tbResultSort.ImageIndex = ticksToFlashStopWindow
+                        tbResultSort.ImageIndex = 11
                         tbResultSort.ToolTipText = "Results shown alphabetically"
                     End If
 
@@ -135,7 +133,7 @@ Partial Public Class Main
 
     ''' <summary>
     ''' Alternates the button image and counts flashStopWindow down, stopping once it drops below
-    ''' zero. Starting at 3 gives four ticks (3, 2, 1, 0), which always end on image 8, the same
+    ''' zero. Starting at 11 gives twelve ticks (11 down to 0), which always end on image 8, the same
     ''' image the toggle shows while blocking is on.
     ''' </summary>
     Private Sub FlashWindowTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlashWindowTimer.Tick
@@ -450,7 +448,6 @@ Partial Public Class Main
     Private Sub ToolBar_ButtonDropDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles ToolBar.ButtonDropDown
 
         Dim intFontSize As Integer
-        Dim strZoomLevel As String
 
         Select Case e.Button.Text
 
@@ -503,8 +500,7 @@ Partial Public Class Main
 
                 ' The zoom shown comes from currentZoomLevel, not from the browser, so it reflects
                 ' only the last level set through Zoom.
-                strZoomLevel = currentZoomLevel
-                Select Case strZoomLevel
+                Select Case currentZoomLevel
                     Case "50"
                         tbZoom50.Checked = True
                     Case "70"
