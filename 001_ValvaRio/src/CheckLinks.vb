@@ -151,7 +151,7 @@ Public Class CheckLinks
             ' If either key is missing, OpenSubKey returns Nothing and the next call throws. The
             ' empty Catch then keeps the hard-coded agent above.
             myRegistry = Registry.CurrentUser.OpenSubKey("Software", False).OpenSubKey("SOLNETIXCommon", False)
-            userAgent = myRegistry.GetValue("UserAgent")
+            userAgent = myRegistry.GetValue("UserAgent", userAgent)
             myRegistry = Nothing
         Catch
         End Try
@@ -255,7 +255,8 @@ Public Class CheckLinks
                         & "Problem is: " & ex.Message, "Database problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     btnStart.Enabled = True
                     Me.Cursor = Cursors.Default
-                    Exit Sub
+                    Output.Close()
+                    GoTo CloseDown
                 End Try
                 '
                 If CheckDB.HasRows Then
