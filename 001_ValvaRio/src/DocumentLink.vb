@@ -123,11 +123,13 @@ Public Class DocumentLink
     End Sub
 
     Public Sub CancelEdit() Implements System.ComponentModel.IEditableObject.CancelEdit
-        mEditing = False
-        ' restore the original values
-        SequenceNumber = mOldSequenceNumber
-        Address = mOldAddress
-        AddressDescription = moldAddressDescription
+        If mEditing Then
+            mEditing = False
+            ' restore the original values
+            SequenceNumber = mOldSequenceNumber
+            Address = mOldAddress
+            AddressDescription = moldAddressDescription
+        End If
         ' A link cancelled before its first EndEdit is dropped from its collection through
         ' RemoveMe. IsNew is cleared first so a later cancel does not raise it again.
         If mIsNew Then
@@ -151,9 +153,9 @@ Public Class DocumentLink
             ' of only spaces counts as none.
             If Not IsNumeric(Me.SequenceNumber) Then
                 Return "You must enter a numeric sequence number"
-            ElseIf CInt(Me.SequenceNumber) < 0 Then
+            ElseIf Math.Round(CDbl(Me.SequenceNumber)) < 0 Then
                 Return "You must enter a positive sequence number"
-            ElseIf CInt(Me.SequenceNumber) > 9999 Then
+            ElseIf Math.Round(CDbl(Me.SequenceNumber)) > 9999 Then
                 Return "You must enter a sequence number less than 10,000"
             ElseIf Len(Trim(Me.Address)) = 0 Then
                 Return "You must enter an address"
