@@ -223,6 +223,7 @@ Public Class LIEntry
         Dim aPointerArray() As RecordPointer
         Dim aWordsArray() As String
         Dim aSearchTermsList() As String
+        Dim intOriginalKey As Integer = mDataKeyField
 
         ' Only the date and time are set here. The " by user" suffix is appended after the commit,
         ' so the value placed between # marks in the SQL stays a bare date literal.
@@ -331,6 +332,9 @@ Public Class LIEntry
         End If
 
 
+        ' Until the commit, a failure leaves the entry, and for a new entry its links and index
+        ' entries, with the keys they had before this save, so that saving again stores them.
+        Try
         Try
             Database.ExecuteToResults("Select * From LILink Where [ItemId] =" & Str(mDataKeyField))
         Catch ex As Exception
@@ -592,6 +596,22 @@ NextOuterLoop:
                 End Try
             End If
         Next
+
+        Catch
+            If intOriginalKey = 0 Then
+                For Each aWebLink As WebLink In mWebLinks
+                    aWebLink.LinkId = 0
+                Next
+                For Each aDocumentLink As DocumentLink In mDocumentLinks
+                    aDocumentLink.LinkId = 0
+                Next
+                For Each anIndex As IndexEntry In mIndexEntries
+                    anIndex.IndexId = 0
+                Next
+            End If
+            mDataKeyField = intOriginalKey
+            Throw
+        End Try
 
         ' and commit
         Database.Commit()
