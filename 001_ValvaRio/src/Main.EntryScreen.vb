@@ -19,9 +19,9 @@ Partial Public Class Main
             Me.WindowState = FormWindowState.Maximized
             ' In the maximised case the saved size and position are ignored and only the splitter
             ' widths are used.
+            ScaleForm(Me, currentScaleFactor, False)
             If formSplitterLeft <> "" Then panelMain.Width = CInt(formSplitterLeft)
             If formSplitterRight <> "" Then tpanelExtras.Width = CInt(formSplitterRight)
-            ScaleForm(Me, currentScaleFactor, False)
         Else
             ' When we scale the form we invoke autoscale which forces the form size to 
             ' the design size if autoscale size is set in the design size. To avoid confusion
