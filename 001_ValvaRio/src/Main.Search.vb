@@ -115,7 +115,7 @@ Partial Public Class Main
             ReenableStuff()
             Exit Sub
         End If
-        If CInt(txtSearch.Text) < 1 Then
+        If CDbl(txtSearch.Text) < 1 OrElse CDbl(txtSearch.Text) > Integer.MaxValue Then
             MessageBox.Show("Datatabase references are positive numbers", _
              "Invalid search text", MessageBoxButtons.OK, MessageBoxIcon.Error)
             txtSearch.Focus()
@@ -382,6 +382,13 @@ BuildStatement:
         Next
         SimpleSearchText = Trim(SimpleSearchText)
         txtSearch.Text = SimpleSearchText
+
+        If SimpleSearchText = "" Then
+            MessageBox.Show("After removing punctuation, there is no text to look up.", _
+             "No look up text", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            txtSearch.Focus()
+            Exit Sub
+        End If
 
         DisableStuff()
 
