@@ -87,7 +87,7 @@ Partial Public Class Main
         Dim DOM As XmlElement = xmlControlData.DocumentElement
         ' The engine type is appended to the destination connection string, so an empty value must
         ' stop the process before the database is closed.
-        If DOM.SelectSingleNode("engineType").InnerText Is Nothing OrElse DOM.SelectSingleNode("engineType").InnerText = "" Then
+        If DOM.SelectSingleNode("engineType") Is Nothing OrElse DOM.SelectSingleNode("engineType").InnerText = "" Then
             MessageBox.Show("Control file " + Application.StartupPath + "\LIMaintenance.xml" + ControlChars.CrLf + "does not contain an 'engineType' element or the 'engineType' element is empty.", "Startup Problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If
