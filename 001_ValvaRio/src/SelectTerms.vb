@@ -65,17 +65,18 @@ Public Class SelectTerms
 
 	Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
 		Dim mBindMngr As DataTable = CType(dgSuggestions.DataSource, DataTable)
-		Dim strSelected As String = String.Empty
+		Dim lstSelected As New List(Of String)
 		Dim intInd As Integer
 		' Grid row i is table row i only because sorting is off and new rows are not allowed.
 		For intInd = 0 To mBindMngr.Rows.Count - 1
 			If CBool(dgSuggestions(intInd, 0)) Then
-				strSelected &= " " & dgSuggestions(intInd, 1).ToString
+				lstSelected.Add(dgSuggestions(intInd, 1).ToString)
 			End If
 		Next
-		' With nothing ticked this yields one empty string, and a term containing spaces comes
-		' back as several entries, e.g. ticked "a" and "b c" give {"a", "b", "c"}.
-		mSuggestions = strSelected.Trim.Split(" "c)
+		' With nothing ticked this yields one empty string; each ticked term comes back whole,
+		' e.g. ticked "a" and "b c" give {"a", "b c"}.
+		If lstSelected.Count = 0 Then lstSelected.Add(String.Empty)
+		mSuggestions = lstSelected.ToArray()
 		Me.DialogResult = DialogResult.OK
 		Me.Close()
 	End Sub
