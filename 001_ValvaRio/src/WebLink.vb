@@ -173,9 +173,9 @@ Public Class WebLink
             ' 9999.
             If Not IsNumeric(SequenceNumber) Then
                 Return "You must enter a numeric sequence number"
-            ElseIf CInt(SequenceNumber) < 0 Then
+            ElseIf Math.Round(CDbl(SequenceNumber)) < 0 Then
                 Return "You must enter a positive sequence number"
-            ElseIf CInt(SequenceNumber) > 9999 Then
+            ElseIf Math.Round(CDbl(SequenceNumber)) > 9999 Then
                 Return "You must enter a sequence number less than 10,000"
             End If
 
