@@ -51,9 +51,10 @@ Public Class WebLinks
             Dim intMaxSequenceNumber As Integer = 0
             ' Calculate a new sequence number by examining the existing keys
             For iterator As Integer = 0 To (Me.List.Count - 1)
-                ' Every link must hold a numeric sequence number here, or CInt throws. The new
+                ' Links holding a non-numeric sequence number are skipped. The new
                 ' link's own 0 never raises the maximum.
-                If CInt(CType(Me.List.Item(iterator), WebLink).SequenceNumber) > intMaxSequenceNumber Then
+                If IsNumeric(CType(Me.List.Item(iterator), WebLink).SequenceNumber) AndAlso _
+                        CInt(CType(Me.List.Item(iterator), WebLink).SequenceNumber) > intMaxSequenceNumber Then
                     intMaxSequenceNumber = CType(Me.List.Item(iterator), WebLink).SequenceNumber
                 End If
             Next
