@@ -253,7 +253,7 @@ Module _Module
                     File.Delete(thisFile.FullName)
                 End If
             Next
-            File.Create(Path.Combine(Application.StartupPath, databaseDirectoryVersion))
+            File.Create(Path.Combine(Application.StartupPath, databaseDirectoryVersion)).Close()
             .Close()
             .Dispose()
         End With
