@@ -21,6 +21,7 @@ Public Class FormScaler
     End Property
 
     Private Sub FormScaler_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        startingUp = True
         Me.HelpProvider.HelpNamespace = Application.StartupPath & "/LordeNor.chm"
         ScaleForm(Me, currentScaleFactor, True)
         ' Slider position on entry; Exit and a No on closing move the slider back to it.
