@@ -182,7 +182,7 @@ Partial Public Class Main
             ' With any user data present, both flags come only from the user file, and an absent
             ' element there means off even if the default file turns it on. Only the presence of
             ' the element counts; its content is ignored.
-            If xmlUserControlData.DocumentElement.InnerText <> "" Then
+            If xmlUserControlData.DocumentElement IsNot Nothing AndAlso xmlUserControlData.DocumentElement.InnerText <> "" Then
                 ' User control file exists
                 stopNewWindows = Not (xmlUserControlData.DocumentElement.SelectSingleNode("StopNewWindow") Is Nothing)
                 autoHide = Not (xmlUserControlData.DocumentElement.SelectSingleNode("AutoHide") Is Nothing)
