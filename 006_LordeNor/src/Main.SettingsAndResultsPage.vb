@@ -67,11 +67,11 @@ Partial Public Class Main
         If parser.WhereClause <> "" Then
             ' The parser's clause is inserted straight after "FROM LIEntry " and followed by
             ' "AND", so it must begin with WHERE and end with a space.
-            sqlcmd = sqlcmd & parser.WhereClause & "AND WhenLastChanged >= #" & Date.Today.AddDays(-Me.softButtons(i).NumberOfDaysForNew).ToString("MM/dd/yyyy") & "# "
+            sqlcmd = sqlcmd & parser.WhereClause & "AND WhenLastChanged >= #" & Date.Today.AddDays(-Me.softButtons(i).NumberOfDaysForNew).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# "
         Else
             ' The cutoff day is included. For example, with NumberOfDaysForNew = 7 the count
             ' covers entries changed on or after the date seven days before today.
-            sqlcmd = sqlcmd & "WHERE WhenLastChanged >= #" & Date.Today.AddDays(-Me.softButtons(i).NumberOfDaysForNew).ToString("MM/dd/yyyy") & "# "
+            sqlcmd = sqlcmd & "WHERE WhenLastChanged >= #" & Date.Today.AddDays(-Me.softButtons(i).NumberOfDaysForNew).ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# "
         End If
         ' If the query fails, recordCount stays 0 and the button does not flash.
         Try
@@ -381,6 +381,7 @@ Partial Public Class Main
                         Database2.ExecuteToResults(sqlstring)
                     Catch ex As Exception
                         MessageBox.Show("Problem reading links using: '" & Database2.CommandText & "'." & vbCrLf & "Problem is: " & ex.Message, "Data access problem", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        doc.Close()
                         Exit Sub
                     End Try
                     If Database2.HasRows Then
