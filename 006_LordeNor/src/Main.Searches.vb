@@ -243,7 +243,7 @@ Partial Public Class Main
         End Try
 
         If Database.HasRows = False Then
-            LogAction(searchType, txtSearch.Text, 0)
+            LogAction(searchType, newSearchParameter, 0)
             MessageBox.Show("Sorry, there are no entries matching your look up.  Please try again with different look up text.", "Nothing found", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
             txtSearch.Text = newSearchParameter
