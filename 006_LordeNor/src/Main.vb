@@ -143,7 +143,7 @@ Partial Public Class Main
     ''' <summary>
     ''' The high bit of the result is set while the key is down.
     ''' </summary>
-    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Long) As Integer
+    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Integer) As Integer
 
     ''' <summary>
     ''' The WebBrowser ActiveX control and MSHTML need a single-threaded apartment.

@@ -9,4 +9,4 @@ int SetWindowsHookEx(int idHook, void *hookProc, void *hInstance, int threadId) 
 
 int CallNextHookEx(int hHook, int nCode, int wParam, void *lParam) { return 0; }
 
-int GetAsyncKeyState(long long vKey) { return 0; }
+int GetAsyncKeyState(int vKey) { return 0; }
