@@ -126,21 +126,6 @@ Module Main
                 Return 5
             End If
 
-            If Parameters(0).ToLower = "auto" Then
-                ' Pruning runs before the new file is written, so up to NumberOfBackupsToKeep + 1
-                ' dated files remain afterwards. With 10 to keep and 12 on disk, the two oldest
-                ' (indexes 0 and 1) go, then this run adds an eleventh.
-                Dim TargetFile As FileInfo() = DP.GetFiles("LocalInformation.*.mdb")
-                If TargetFile.Length > NumberOfBackupsToKeep Then
-                    Dim BC As ByCreateDate = New ByCreateDate
-                    ' Oldest first, so the lowest indexes are the ones deleted.
-                    Array.Sort(TargetFile, BC)
-                    For Index = 0 To TargetFile.Length - NumberOfBackupsToKeep - 1
-                        TargetFile(Index).Delete()
-                    Next
-                End If
-            End If
-
             If OverwriteBackup Then
                 ' CopyTo does not overwrite, so the old file must be removed before the template
                 ' is copied over it.
@@ -197,6 +182,21 @@ Module Main
             BackupGroups(LISBasicService, Parameters(2), Parameters(3), TargetDB, LogWriter)
 
             BackupHides(LISBasicService, Parameters(2), Parameters(3), TargetDB, LogWriter)
+
+            If Parameters(0).ToLower = "auto" Then
+                ' Pruning runs after the new file is filled, so up to NumberOfBackupsToKeep + 1
+                ' dated files remain afterwards, counting this run's file. With 10 to keep and 13
+                ' on disk, the two oldest (indexes 0 and 1) go, leaving eleven.
+                Dim TargetFile As FileInfo() = DP.GetFiles("LocalInformation.*.mdb")
+                If TargetFile.Length > NumberOfBackupsToKeep + 1 Then
+                    Dim BC As ByCreateDate = New ByCreateDate
+                    ' Oldest first, so the lowest indexes are the ones deleted.
+                    Array.Sort(TargetFile, BC)
+                    For Index = 0 To TargetFile.Length - NumberOfBackupsToKeep - 2
+                        TargetFile(Index).Delete()
+                    Next
+                End If
+            End If
 
             LogProgress("Backup complete", LogWriter)
             LogWriter.Close()
@@ -257,9 +257,9 @@ Module Main
                 SQL.Append("'" + SqlSafe(Entry.SearchTerms) + "', ")
             End If
             ' The month is written as a name so that day and month cannot be swapped when Access
-            ' reads the literal. The name comes from the current culture.
-            SQL.Append("#" + Entry.WhenAdded.ToString("d MMMM yyyy HH:mm:ss") + "#, ")
-            SQL.Append("#" + Entry.WhenLastChanged.ToString("d MMMM yyyy HH:mm:ss") + "#, ")
+            ' reads the literal. The name comes from the invariant culture.
+            SQL.Append("#" + Entry.WhenAdded.ToString("d MMMM yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#, ")
+            SQL.Append("#" + Entry.WhenLastChanged.ToString("d MMMM yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#, ")
             SQL.Append("'" + SqlSafe(Entry.ModifiedBy) + "', ")
             SQL.Append(Entry.ItemPopularity.ToString() + ", ")
             If Entry.RequiresPTags Then
@@ -268,7 +268,7 @@ Module Main
                 SQL.Append("false")
             End If
             If Entry.ReviewDate <> Nothing Then
-                SQL.Append(", #" + Entry.ReviewDate.ToString("d MMMM yyyy HH:mm:ss") + "#")
+                SQL.Append(", #" + Entry.ReviewDate.ToString("d MMMM yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "#")
             End If
             SQL.Append(")")
             db.ExecuteDirect(SQL.ToString())

@@ -93,7 +93,7 @@ Public Class BackupTests
             Assert.Equal(0, Backup("auto", keep:="~1"))
             Threading.Thread.Sleep(1100)
             Assert.Equal(0, Backup("auto", keep:="~1"))
-            ' Pruning comes before each copy: the second run removes the oldest, leaving its own and the first run's.
+            ' Pruning follows each filled copy: the second run removes the oldest, leaving its own and the first run's.
             Dim names As String() = Backups()
             Assert.Equal(2, names.Length)
             Assert.All(names, Sub(n) Assert.Matches("^LocalInformation\.\d{12}\.mdb$", n))
