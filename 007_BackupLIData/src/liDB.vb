@@ -33,6 +33,7 @@ Public Class liDB
     End Sub
 
     Public Sub ExecuteToResults(ByVal SQL As String)
+        If mDBResults IsNot Nothing AndAlso Not mDBResults.IsClosed Then mDBResults.Close()
         mDBCommand.CommandText = SQL
         ' Read, the Get functions, HasRows and CloseResults all act on this reader, so they need a
         ' prior ExecuteToResults.
