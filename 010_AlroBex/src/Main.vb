@@ -160,7 +160,7 @@ Partial Public Class Main
         Dim indicator As Boolean = False ' this flag is used to see whether there is at least one row left in the table
         ' We don't want to delete the last row thereby removing web intranet access control completely
         For Each aUser As DataRow In database.DataSet.Tables(0).Rows
-            If aUser.RowState = DataRowState.Deleted OrElse aUser.RowState = DataRowState.Modified OrElse aUser.RowState = DataRowState.Unchanged Then
+            If aUser.RowState = DataRowState.Added OrElse aUser.RowState = DataRowState.Modified OrElse aUser.RowState = DataRowState.Unchanged Then
                 indicator = True
                 Exit For
             End If
