@@ -89,6 +89,7 @@ Module _Module
             If proceed Then
                 form1.ShowDialog()
             End If
+            form1.Dispose()
 
         End While
 
