@@ -87,11 +87,12 @@ Public Class liDB
             mDBAdapter.Update(mDataSet, mDataSetTableName)
         Catch ex As Exception
             Dim msg As String = ""
-            ' Only "OK" means success; a failure returns each row error after a line break, or an
-            ' empty string if no row has one.
+            ' Only "OK" means success; a failure returns each row error after a line break, or the
+            ' exception message if no row has one.
             For Each errRow As DataRow In mDataSet.Tables(0).GetErrors
                 msg &= ControlChars.CrLf & errRow.RowError
             Next
+            If msg = "" Then msg = ex.Message
             Return msg
         End Try
 
