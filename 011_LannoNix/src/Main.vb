@@ -371,6 +371,7 @@ Public Class Main
                                 "Program cannot contine." & vbCrLf & _
                                 "Installation has failed." & vbCrLf & vbCrLf & _
                                 "Problem was: " & ex.Message, "Problem opening database", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If objLIDatabase IsNot Nothing Then objLIDatabase.Close()
             Me.btnInstall.Enabled = True
             Me.Cursor = Cursors.Default
             Exit Sub
@@ -406,6 +407,7 @@ Public Class Main
                                     "Program cannot contine." & vbCrLf & _
                                     "Installation has failed." & vbCrLf & vbCrLf & _
                                     "Problem was: " & ex2.Message, "Problem adding field", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                objLIDatabase.Close()
                 Me.btnInstall.Enabled = True
                 Me.Cursor = Cursors.Default
                 Exit Sub
@@ -425,6 +427,7 @@ Public Class Main
                                        "Program cannot contine." & vbCrLf & _
                                        "Installation has failed." & vbCrLf & vbCrLf & _
                                        "Problem was: " & ex3.Message, "Problem updating field", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                objLIDatabase.Close()
                 Me.btnInstall.Enabled = True
                 Me.Cursor = Cursors.Default
                 Exit Sub
@@ -437,6 +440,7 @@ Public Class Main
                                        "Program cannot contine." & vbCrLf & _
                                        "Installation has failed." & vbCrLf & vbCrLf & _
                                        "Problem was: " & ex3.Message, "Problem deleting field", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                objLIDatabase.Close()
                 Me.btnInstall.Enabled = True
                 Me.Cursor = Cursors.Default
                 Exit Sub
@@ -467,6 +471,7 @@ Public Class Main
                                     "Program cannot contine." & vbCrLf & _
                                     "Installation has failed." & vbCrLf & vbCrLf & _
                                     "Problem was: " & ex2.Message, "Problem adding field", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                objLIDatabase.Close()
                 Me.btnInstall.Enabled = True
                 Me.Cursor = Cursors.Default
                 Exit Sub
