@@ -142,7 +142,9 @@ Public Class DocumentLinks
             ' The loop includes the new link itself, whose 0 cannot be the largest. Existing 10,
             ' 20 and 35 give the new link 45. In an otherwise empty list it gets 10.
             For loop1 = 0 To List.Count - 1
-                If CInt(CType(List.Item(loop1), DocumentLink).SequenceNumber) > largestSequence Then largestSequence = CInt(CType(List.Item(loop1), DocumentLink).SequenceNumber)
+                ' Links holding a non-numeric sequence number are skipped.
+                If IsNumeric(CType(List.Item(loop1), DocumentLink).SequenceNumber) AndAlso _
+                        CInt(CType(List.Item(loop1), DocumentLink).SequenceNumber) > largestSequence Then largestSequence = CInt(CType(List.Item(loop1), DocumentLink).SequenceNumber)
             Next
             CType(List.Item(index), DocumentLink).SequenceNumber = (largestSequence + 10).ToString
         End If
