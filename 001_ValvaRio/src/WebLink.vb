@@ -143,12 +143,14 @@ Public Class WebLink
     End Sub
 
     Public Sub CancelEdit() Implements IEditableObject.CancelEdit
-        mEditing = False
-        ' Restoring through the setters raises the change events and flags the entry again
-        ' when a value differs.
-        Me.SequenceNumber = Me.mOldSequenceNumber
-        Me.Address = Me.mOldAddress
-        Me.AddressDescription = Me.moldAddressDescription
+        If mEditing Then
+            mEditing = False
+            ' Restoring through the setters raises the change events and flags the entry again
+            ' when a value differs.
+            Me.SequenceNumber = Me.mOldSequenceNumber
+            Me.Address = Me.mOldAddress
+            Me.AddressDescription = Me.moldAddressDescription
+        End If
         If mIsNew Then
             ' Cleared before raising so that a second cancel cannot remove the link twice.
             mIsNew = False
@@ -157,8 +159,8 @@ Public Class WebLink
     End Sub
 
     Public Sub EndEdit() Implements IEditableObject.EndEdit
-        ' A committed link is no longer new, so a later CancelEdit restores values without
-        ' removing it.
+        ' A committed link is no longer new, so a later CancelEdit neither removes it nor
+        ' restores its values.
         mIsNew = False
         mEditing = False
     End Sub
