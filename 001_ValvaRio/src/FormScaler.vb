@@ -30,6 +30,7 @@ Public Class FormScaler
     End Property
 
     Private Sub FormScaler_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        startingUp = True
         HelpProvider.HelpNamespace = Application.StartupPath & "/ValvaRio.chm"
         ScaleForm(Me, currentScaleFactor, True)
         ' Saved before the slider is set, so Exit or a declined close can return to this scale.
