@@ -108,8 +108,8 @@ Public Class LIEntry
                 mSearchTerms = .GetString(.GetOrdinal("SearchTerms"))
                 ' Dates are kept as display strings in this form. Save writes these strings back
                 ' into # literals.
-                mWhenAdded = .GetDateTime(.GetOrdinal("WhenAdded")).ToString("d MMMM yyyy HH:mm:ss")
-                mWhenLastChanged = .GetDateTime(.GetOrdinal("WhenLastChanged")).ToString("d MMMM yyyy HH:mm:ss") & " by " & _
+                mWhenAdded = .GetDateTime(.GetOrdinal("WhenAdded")).ToString("d MMMM yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
+                mWhenLastChanged = .GetDateTime(.GetOrdinal("WhenLastChanged")).ToString("d MMMM yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & " by " & _
                     .GetString(.GetOrdinal("ModifiedBy"))
                 If Database.IsDBNull(.GetOrdinal("ReviewDate")) Then
                     mReviewDate = ""
@@ -227,7 +227,7 @@ Public Class LIEntry
 
         ' Only the date and time are set here. The " by user" suffix is appended after the commit,
         ' so the value placed between # marks in the SQL stays a bare date literal.
-        mWhenLastChanged = Now().ToString("d MMMM yyyy HH:mm:ss")
+        mWhenLastChanged = Now().ToString("d MMMM yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
 
         aWordsArray = ParseTermsFromString(mTitle, " ", StopListItems, numberOfStopListItems)
         aSearchTermsList = BuildSearchTerms(aWordsArray)
@@ -643,7 +643,7 @@ NextOuterLoop:
     ''' does not depend on day and month order.
     ''' </summary>
     Private Function SQLDate(ByVal Value As String) As String
-        Return CDate(Value).ToString("d MMMM yyyy")
+        Return CDate(Value).ToString("d MMMM yyyy", System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>

@@ -486,7 +486,7 @@ BuildStatement:
             strSQL = "Select ItemId FROM LIEntry "
             ' Strictly before midnight of the given day, so entries changed on that day are
             ' excluded.
-            strSQL = strSQL & "WHERE [WhenLastChanged] < #" & CDate(txtSearch.Text).ToString("d MMMM yyyy") & "# "
+            strSQL = strSQL & "WHERE [WhenLastChanged] < #" & CDate(txtSearch.Text).ToString("d MMMM yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# "
             strSQL = strSQL & "ORDER BY [WhenLastChanged]"
             database.ExecuteToResults(strSQL)
         Catch ex As Exception
@@ -561,7 +561,7 @@ BuildStatement:
         Try
             strSQL = "Select ItemId FROM LIEntry "
             ' On or before the given day, which matches the wording of the no-match message.
-            strSQL = strSQL & "WHERE [ReviewDate] <= #" & CDate(txtSearch.Text).ToString("d MMMM yyyy") & "# "
+            strSQL = strSQL & "WHERE [ReviewDate] <= #" & CDate(txtSearch.Text).ToString("d MMMM yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# "
             strSQL = strSQL & "ORDER BY [ReviewDate]"
             database.ExecuteToResults(strSQL)
         Catch ex As Exception
@@ -636,7 +636,7 @@ BuildStatement:
         Try
             strSQL = "Select ItemId FROM LIEntry "
             ' From midnight of the given day onward, so that whole day is included.
-            strSQL = strSQL & "WHERE [WhenLastChanged] >= #" & CDate(txtSearch.Text).ToString("d MMMM yyyy") & "# "
+            strSQL = strSQL & "WHERE [WhenLastChanged] >= #" & CDate(txtSearch.Text).ToString("d MMMM yyyy", System.Globalization.CultureInfo.InvariantCulture) & "# "
             strSQL = strSQL & "ORDER BY [WhenLastChanged]"
             database.ExecuteToResults(strSQL)
         Catch ex As Exception
