@@ -214,6 +214,11 @@ Partial Public Class Main
         Next
         newSearchParameter = Trim(newSearchParameter)
         searchParameter = newSearchParameter
+        If newSearchParameter = "" Then
+            MessageBox.Show("After removing punctuation, there is no text to look up.", "No look up text", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            txtSearch.Focus()
+            Exit Sub
+        End If
 
         Dim sqlSelect As String
         Dim sortorder As String
@@ -231,8 +236,7 @@ Partial Public Class Main
             sqlSelect = "Select LIIndexEntry.IndexEntry, LIIndexEntry.ItemId, LIEntry.ItemTitle, LIEntry.Popularity, "
             sqlSelect += "LIEntry.ItemRef, LIEntry.ItemText, LIEntry.RequiresPTags, LIEntry.WhenAdded, LIEntry.WhenLastChanged, LIEntry.ReviewDate "
             sqlSelect += "FROM LIIndexEntry INNER JOIN LIEntry ON LIIndexEntry.ItemId = LIEntry.ItemId "
-            ' This is a prefix match. If nothing survives the filtering, the pattern is "%" and
-            ' every index entry matches.
+            ' This is a prefix match.
             sqlSelect += "WHERE [IndexEntry] Like '" + newSearchParameter + "%' "
             sqlSelect += sortorder
             Database.ExecuteToResults(sqlSelect)
