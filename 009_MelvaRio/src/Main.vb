@@ -608,7 +608,7 @@ Public Class Main
         ' fails above, the old marker stays and client PCs see no change.
         If Not versionFileFound Then
             Try
-                File.Create(Path.Combine(databaseDirectory, "Version." + txtVersion.Text))
+                File.Create(Path.Combine(databaseDirectory, "Version." + txtVersion.Text)).Close()
             Catch fileExcpt As Exception
                 MessageBox.Show("Unable to create version file '" + Path.Combine(databaseDirectory, "Version." + txtVersion.Text) + "'" + vbCrLf + _
                    "Program cannot continue" + vbCrLf + _
