@@ -69,6 +69,11 @@ Public Class EntryTests
                     Assert.Equal("1 of 1 Library opening hours", Search(form, "btnDBId", library.ToString))
                     Assert.Equal("1 of 1 Recycling collections", Search(form, "btnLIRef", "rec"))
                     Assert.Equal("", answers.AllText)
+                    ' Only punctuation leaves nothing to look up, and a reference past the integer range is refused.
+                    Search(form, "btnAZ", "%%")
+                    Search(form, "btnDBId", "99999999999")
+                    Assert.Contains("there is no text to look up", answers.AllText)
+                    Assert.Contains("Datatabase references are positive numbers", answers.AllText)
                 End Using
             End Sub)
     End Sub

@@ -114,6 +114,9 @@ Public Class ViewerTests
             Browser(form).Navigate("http://solnetix/?council tax")
             Assert.Equal("council tax", search.Text)
             Assert.Equal("", answers.AllText)
+            search.Text = "%%"
+            Dialogs.Find(Of Button)(form, "btnAZ").PerformClick()
+            Assert.Contains("there is no text to look up", answers.AllText)
         End Using
     End Sub
 

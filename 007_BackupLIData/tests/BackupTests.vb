@@ -98,6 +98,12 @@ Public Class BackupTests
             Assert.Equal(2, names.Length)
             Assert.All(names, Sub(n) Assert.Matches("^LocalInformation\.\d{12}\.mdb$", n))
             Assert.DoesNotContain("LocalInformation.010101000000.mdb", names)
+            ' A run that fails partway prunes nothing: an empty template has no tables to fill.
+            File.WriteAllText(Path.Combine(folder, "localinformation.mdb.template"), "")
+            Threading.Thread.Sleep(1100)
+            Assert.Equal(10, Backup("auto", keep:="~1"))
+            Assert.Equal(3, Backups().Length)
+            Assert.Equal(names, Backups().Take(2))
         Finally
             Unseed()
         End Try
