@@ -127,14 +127,16 @@ namespace ALNEVO.Tests
             admin.Get("EditGroup.aspx?oper=add&GroupId=young&GroupDescription=Young+people&ShowLogin=on");
             admin.Get("EditUser.aspx?oper=add&type=w&UserId=jo&Password=Pass-word1&GroupId=young");
             int hidden = admin.AddItem("Council tax help", "<p>Bills.</p>", "", "", "", "cblHides$0", "young");
-            admin.AddItem("Tax credits", "<p>Credits.</p>");
+            admin.AddItem("Tax credits", "<p>Credits[HideFrom young] for staff[/HideFrom], see [hideout].</p>");
             var b = new Browser().Get("LIS.aspx");
             Assert.Equal("/ValidateUser.aspx?return=Lis.aspx", b.Url);
             Assert.Contains("The user id or password is not correct", b.Post("btnSubmit", "txtUserId", "jo", "txtPassword", "wrong").Text);
             b.Post("btnSubmit", "txtUserId", "jo", "txtPassword", "Pass-word1");
             Assert.Equal(new[] { "Tax credits" }, b.Post("searchButton", "search", "tax").Titles);
+            Assert.Contains("Credits, see [hideout].", b.Text);
             Assert.Contains("does not exist", b.Get("LIS.aspx?id=" + hidden).Text);
             Assert.Equal(2, admin.Get("LIS.aspx").Post("searchButton", "search", "tax").Titles.Length);
+            Assert.Contains("Credits for staff, see [hideout].", admin.Text);
             Assert.Equal("/ValidateUser.aspx", b.Get("LIS.aspx").Post("logOutButton").Url);
             Assert.Equal("/ValidateUser.aspx?return=Lis.aspx", b.Get("LIS.aspx").Url);
         }

@@ -511,7 +511,7 @@ Partial Public Class Main
             ' Skip past the 11-character closing tag so the search resumes on the text that
             ' follows it.
             startHideLocationStart = startHideLocation + 11
-            startHideLocation = itemTextLower.IndexOf("[hide", startHideLocationStart)
+            startHideLocation = itemTextLower.IndexOf("[hidefrom", startHideLocationStart)
         End While
         result = result & itemText.Substring(startHideLocationStart)
         Return result

@@ -108,8 +108,10 @@ Public Class ViewerTests
 
             Browser(form).Navigate("http://solnetix/!Ahous")
             Assert.Contains("Matched: Housing, old pensions", Page(form))
+            Sql(Path.Combine(Application.StartupPath, "LocalInformation.mdb"), "UPDATE LIEntry SET ItemText = ? WHERE ItemId = 2", "Bands[HideFrom staff] A-D[/HideFrom], see [hideout].")
             Browser(form).Navigate("http://SOLNETIX2")
             Assert.Contains("Council tax", Page(form))
+            Assert.Contains("Bands A-D, see [hideout].", Page(form))
             Assert.DoesNotContain("Housing benefit", Page(form))
             Browser(form).Navigate("http://solnetix/?council tax")
             Assert.Equal("council tax", search.Text)

@@ -376,8 +376,7 @@ namespace Logic
                         else
                         {
                             startPos = endTokenIndex + 11;
-                            // The search for the next block uses the shorter "[hide" prefix.
-                            tagStartIndex = itemText.ToLower().IndexOf(@"[hide", startPos);
+                            tagStartIndex = itemText.ToLower().IndexOf(@"[hidefrom", startPos);
                         }
                     }
                 }
@@ -546,7 +545,7 @@ namespace Logic
 
                     // Scanning resumes just after the 11-character closing tag.
                     startPos = endTokenIndex + 11;
-                    tagStartIndex = itemText.ToLower().IndexOf(@"[hide", startPos);
+                    tagStartIndex = itemText.ToLower().IndexOf(@"[hidefrom", startPos);
                 }
             }
 
