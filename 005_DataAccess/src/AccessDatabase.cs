@@ -737,18 +737,18 @@ namespace DataAccess
                 List<string> indexAdditions = new List<string>();
                 List<string> indexDeletions = new List<string>();
                 MergeIndexes(indexEntries, entry.IndexEntries, indexAdditions, indexDeletions);
-                foreach (string indexEntry in indexAdditions)
-                {
-                    cmd.Parameters.Clear();
-                    cmd.CommandText = "INSERT INTO LIIndexEntry (ItemId, IndexEntry) VALUES(?, ?);";
-                    cmd.Parameters.Add("ItemId", OleDbType.Integer).Value = entry.ItemId;
-                    cmd.Parameters.Add("IndexEntry", OleDbType.VarChar).Value = indexEntry;
-                    cmd.ExecuteNonQuery();
-                }
                 foreach (string indexEntry in indexDeletions)
                 {
                     cmd.Parameters.Clear();
                     cmd.CommandText = "DELETE FROM LIIndexEntry WHERE ItemId = ? AND IndexEntry = ?;";
+                    cmd.Parameters.Add("ItemId", OleDbType.Integer).Value = entry.ItemId;
+                    cmd.Parameters.Add("IndexEntry", OleDbType.VarChar).Value = indexEntry;
+                    cmd.ExecuteNonQuery();
+                }
+                foreach (string indexEntry in indexAdditions)
+                {
+                    cmd.Parameters.Clear();
+                    cmd.CommandText = "INSERT INTO LIIndexEntry (ItemId, IndexEntry) VALUES(?, ?);";
                     cmd.Parameters.Add("ItemId", OleDbType.Integer).Value = entry.ItemId;
                     cmd.Parameters.Add("IndexEntry", OleDbType.VarChar).Value = indexEntry;
                     cmd.ExecuteNonQuery();
