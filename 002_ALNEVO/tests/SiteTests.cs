@@ -52,6 +52,7 @@ namespace ALNEVO.Tests
         {
             AddTwoItems();
             Assert.Equal(new[] { "Housing benefit" }, new Browser().Get("LIS.aspx").Post("azButton", "search", "hou").Titles);
+            Assert.Contains("there is no text to search for", new Browser().Get("LIS.aspx").Post("azButton", "search", "!!!").Text);
         }
 
         [Fact]

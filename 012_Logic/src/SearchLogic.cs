@@ -166,6 +166,12 @@ namespace Logic
                     }
                 }
 
+                if (result.NewSearchString.Trim() == string.Empty)
+                {
+                    result.ProblemDescription = "After removing punctuation, there is no text to search for";
+                    return result;
+                }
+
                 if (sortOrder == "R")
                 {
                     if (useSql)
