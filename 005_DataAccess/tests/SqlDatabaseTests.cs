@@ -119,13 +119,13 @@ namespace DataAccess.Tests
             Assert.Equal("Alpha health centre", updated.ItemTitle);
             Assert.Null(updated.ReviewDate);
             Assert.Equal(new[] { "Alpha health centre" }, updated.IndexEntries);
+            Assert.Equal(new[] { "minutes.doc", "http://alpha.example/new" }, updated.Links.Select(l => l.Address));
 
             // Only the title's case changes: its index entry is kept, with the new case.
             updated.ItemTitle = "Alpha Health Centre";
             updated.IndexEntries = new List<string> { "Alpha Health Centre" };
             SqlDatabase.UpdateItem(config, updated);
             Assert.Equal(new[] { "Alpha Health Centre" }, SqlDatabase.GetItem(config, itemId).IndexEntries);
-            Assert.Equal(new[] { "minutes.doc", "http://alpha.example/new" }, updated.Links.Select(l => l.Address));
         }
 
         [Fact]
